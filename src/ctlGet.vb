@@ -655,14 +655,14 @@ Public Class ctlGet
                             ' DateInterval values are Day = 4, Month = 2 and Year = 0, so 4 - 2 *
                             ' position gives 4, 2 and 0 for day, month and year. Month Up on
                             ' "31.01.2024" gives "29.02.2024".
-                            Text = DateAdd(4 - 2 * DatePosition, 1, DateTime.Parse(Text)).ToString("dd.MM.yyyy")
+                            Text = DateAdd(CType(4 - 2 * DatePosition, DateInterval), 1, DateTime.Parse(Text)).ToString("dd.MM.yyyy")
                             DatePosition = DatePosition
                             e.Handled = True
                             e.SuppressKeyPress = True
                             Return
                         Case Keys.Down
                             CheckDate()
-                            Text = DateAdd(4 - 2 * DatePosition, -1, DateTime.Parse(Text)).ToString("dd.MM.yyyy")
+                            Text = DateAdd(CType(4 - 2 * DatePosition, DateInterval), -1, DateTime.Parse(Text)).ToString("dd.MM.yyyy")
                             DatePosition = DatePosition
                             e.Handled = True
                             e.SuppressKeyPress = True

@@ -158,7 +158,7 @@ Public Class frmChangePageParams
         Dim l_Pixel As Color
 
         If p_FromFile = "" Then
-            l_Bmp = New Bitmap(CESTY.Temp & "fenraviks_img.bmp")
+            l_Bmp = New Bitmap((CESTY.Temp & "fenraviks_img.bmp").Replace("\", "/"))
         Else
             l_Bmp = New Bitmap(p_FromFile)
         End If
@@ -232,7 +232,7 @@ Public Class frmChangePageParams
 
         ' Pages are rasterised at 300 DPI, so an 8.27 inch wide page becomes about 2480 pixels
         ' wide.
-        l_Settings.Density = New PointD(300, 300)
+        l_Settings.Density = New Density(300, 300)
         l_Images = New MagickImageCollection(p_SourcePDF, l_Settings)
 
 
@@ -304,7 +304,7 @@ Public Class frmChangePageParams
         ' blank image.
         If DirectCast(g_SelectedPage.Controls("imgPodklad").FindForm, frmFenraVik).IsBlankImage = False OrElse
             g_XML.SelectSingleNode("Pages[@Id='" & txtID.Text & "']").Attributes("ImageBlank").Value.Trim = "" Then
-            DirectCast(g_SelectedPage.Controls("imgPodklad"), PictureBox).Load(g_FormDir + cmbImageFull.SelectedItem)
+            DirectCast(g_SelectedPage.Controls("imgPodklad"), PictureBox).Load((g_FormDir + cmbImageFull.SelectedItem).Replace("\", "/"))
         End If
     End Sub
 
@@ -324,7 +324,7 @@ Public Class frmChangePageParams
 
         If chkSingleImage.Checked = False AndAlso cmbImageBlank.SelectedIndex >= 0 Then
             If DirectCast(g_SelectedPage.Controls("imgPodklad").FindForm, frmFenraVik).IsBlankImage Then
-                DirectCast(g_SelectedPage.Controls("imgPodklad"), PictureBox).Load(g_FormDir + cmbImageBlank.SelectedItem)
+                DirectCast(g_SelectedPage.Controls("imgPodklad"), PictureBox).Load((g_FormDir + cmbImageBlank.SelectedItem).Replace("\", "/"))
             End If
         End If
     End Sub

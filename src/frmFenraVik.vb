@@ -274,18 +274,19 @@ Partial Public Class frmFenraVik
                     System.IO.File.Delete(CESTY.Temp & "fenraviks_img.jpg")
                 End If
                 ' The item's text starts with "S" while blank backgrounds are on screen (see
-                ' itmPodklad_Click), so the PDF uses the same background as the screen.
-                If itmPodklad.Text.StartsWith("S") Then
+                ' itmPodklad_Click), so the PDF uses the same background as the screen; a page
+                ' without a blank image shows its full one there too.
+                If itmPodklad.Text.StartsWith("S") AndAlso l_Nodes.Attributes("ImageBlank").Value <> "" Then
                     If g_OldVersion Then
                         System.IO.File.Copy(Application.CommonAppDataPath & "\..\forms\" & Folder & "\" & l_Nodes.Attributes("ImageBlank").Value, CESTY.Temp & "fenraviks_img.jpg")
                     Else
-                        CType(g_Resources.GetObject(l_Nodes.Attributes("ImageBlank").Value), Image).Save(CESTY.Temp & "fenraviks_img.jpg")
+                        CType(g_Resources.GetObject(l_Nodes.Attributes("ImageBlank").Value), Image).Save((CESTY.Temp & "fenraviks_img.jpg").Replace("\", "/"))
                     End If
                 Else
                     If g_OldVersion Then
                         System.IO.File.Copy(Application.CommonAppDataPath & "\..\forms\" & Folder & "\" & l_Nodes.Attributes("ImageFull").Value, CESTY.Temp & "fenraviks_img.jpg")
                     Else
-                        CType(g_Resources.GetObject(l_Nodes.Attributes("ImageFull").Value), Image).Save(CESTY.Temp & "fenraviks_img.jpg")
+                        CType(g_Resources.GetObject(l_Nodes.Attributes("ImageFull").Value), Image).Save((CESTY.Temp & "fenraviks_img.jpg").Replace("\", "/"))
                     End If
                 End If
                 Pdf.PutImage(CESTY.Temp & "fenraviks_img.jpg")
@@ -1328,7 +1329,7 @@ Partial Public Class frmFenraVik
         If g_OldVersion Then
             ' Old-version images are files in the forms folder; ".JPG" is appended when the name
             ' has no extension.
-            img.Load(Path.GetDirectoryName(Application.CommonAppDataPath) & "\forms\" & Me.Folder & "\" & p_Nodes.Attributes("ImageFull").Value & IIf(System.IO.Path.HasExtension(p_Nodes.Attributes("ImageFull").Value), "", ".JPG"))
+            img.Load(Path.GetDirectoryName(Application.CommonAppDataPath) & "/forms/" & Me.Folder & "/" & p_Nodes.Attributes("ImageFull").Value & IIf(System.IO.Path.HasExtension(p_Nodes.Attributes("ImageFull").Value), "", ".JPG"))
         Else
             img.Image = CType(g_Resources.GetObject(p_Nodes.Attributes("ImageFull").Value), Image)
         End If
@@ -1378,6 +1379,8 @@ Partial Public Class frmFenraVik
         ' Handlers run in the order added, so the group is updated before the form recalculates.
         AddHandler l_Ctrl.TextChanged, AddressOf txtSwitch_Click
         AddHandler l_Ctrl.TextChanged, AddressOf Txt_TextChanged
+        AddHandler l_Ctrl.MouseEnter, AddressOf txtSwitch_MouseEnter
+        AddHandler l_Ctrl.MouseLeave, AddressOf txtSwitch_MouseLeave
 
     End Sub
 
@@ -2007,14 +2010,14 @@ Partial Public Class frmFenraVik
 
                 Me.IsBlankImage = True
                 If Me.g_OldVersion Then
-                    CType(Me.TabControl.TabPages("Strana" & l_Nodes.Attributes("Id").Value).Controls("imgPodklad"), PictureBox).Load(Application.CommonAppDataPath & "\..\forms\" & Me.Folder & "\" & l_Nodes.Attributes("ImageBlank").Value)
+                    CType(Me.TabControl.TabPages("Strana" & l_Nodes.Attributes("Id").Value).Controls("imgPodklad"), PictureBox).Load(Application.CommonAppDataPath & "/../forms/" & Me.Folder & "/" & l_Nodes.Attributes("ImageBlank").Value)
                 Else
                     CType(Me.TabControl.TabPages("Strana" & l_Nodes.Attributes("Id").Value).Controls("imgPodklad"), PictureBox).Image = CType(g_Resources.GetObject(l_Nodes.Attributes("ImageBlank").Value), Image)
                 End If
             Else
                 Me.IsBlankImage = False
                 If Me.g_OldVersion Then
-                    CType(Me.TabControl.TabPages("Strana" & l_Nodes.Attributes("Id").Value).Controls("imgPodklad"), PictureBox).Load(Application.CommonAppDataPath & "\..\forms\" & Me.Folder & "\" & l_Nodes.Attributes("ImageFull").Value)
+                    CType(Me.TabControl.TabPages("Strana" & l_Nodes.Attributes("Id").Value).Controls("imgPodklad"), PictureBox).Load(Application.CommonAppDataPath & "/../forms/" & Me.Folder & "/" & l_Nodes.Attributes("ImageFull").Value)
                 Else
                     CType(Me.TabControl.TabPages("Strana" & l_Nodes.Attributes("Id").Value).Controls("imgPodklad"), PictureBox).Image = CType(g_Resources.GetObject(l_Nodes.Attributes("ImageFull").Value), Image)
                 End If
