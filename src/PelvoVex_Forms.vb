@@ -165,13 +165,13 @@ Public Class PelvoVex_Forms
                     If Not Directory.Exists(CESTY.AppPath & "\install") Then
                         Directory.CreateDirectory(CESTY.AppPath & "\install")
                     End If
-                    File.Copy(CESTY.Temp & "install\PelvoVexInstall.Exe", CESTY.AppPath & "\PelvoVexInstall.Exe", True)
+                    File.Copy(CESTY.Temp & "INSTALL\PelvoVexInstall.Exe", CESTY.AppPath & "\PelvoVexInstall.exe", True)
                     For Each _file In Directory.EnumerateFiles(CESTY.Temp & "INSTALL\")
                         If Not Path.GetFileName(_file).ToUpper = "PELVOVEXINSTALL.EXE" Then
                             File.Copy(_file, CESTY.AppPath & "\install\" & Path.GetFileName(_file), True)
                         End If
                     Next
-                    File.Copy(CESTY.Temp & "INSTALL.XML", CESTY.AppPath & "\INSTALL.XML", True)
+                    File.Copy(CESTY.Temp & "Install.xml", CESTY.AppPath & "\Install.XML", True)
                     Dim _STring As String = "acti=upd&guid=" & System.Web.HttpUtility.UrlEncode(My.Settings.cSerialNumber) &
                        "&vers=" & System.Web.HttpUtility.UrlEncode(Application.ProductVersion)
                     Using WC As New System.Net.WebClient()
