@@ -166,7 +166,7 @@ Public Class frmChangePageParams
         ' The colour copy is written before the question, so answering No still keeps it; the
         ' background-free copy gets a "_" prefix, which the combo selections after loading rely
         ' on.
-        l_Bmp.Save(g_FormDir & p_FileName, Imaging.ImageFormat.Jpeg)
+        l_Bmp.Save((g_FormDir & p_FileName).Replace("\", "/"), Imaging.ImageFormat.Jpeg)
 
         If MessageBox.Show("Vytvořit obrázek be podkladu ?", Text, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
             l_Bmp.Dispose()
@@ -220,7 +220,7 @@ Public Class frmChangePageParams
 
 
         Application.DoEvents()
-        l_Bmp.Save(g_FormDir & "_" & p_FileName, Imaging.ImageFormat.Jpeg)
+        l_Bmp.Save((g_FormDir & "_" & p_FileName).Replace("\", "/"), Imaging.ImageFormat.Jpeg)
         l_Bmp.Dispose()
     End Sub
 
@@ -239,13 +239,13 @@ Public Class frmChangePageParams
         Using l_Images
             l_Page = 0
             If l_Images.Count = 1 Then
-                l_Images.Item(0).Write(IO.Path.GetDirectoryName(p_SourcePDF) & "\" & IO.Path.GetFileNameWithoutExtension(p_SourcePDF) & ".JPG")
+                l_Images.Item(0).Write(IO.Path.GetDirectoryName(p_SourcePDF) & "/" & IO.Path.GetFileNameWithoutExtension(p_SourcePDF) & ".JPG")
                 Exit Sub
             End If
             For Each l_Image As MagickImage In l_Images
                 l_Image.Format = MagickFormat.Jpg
                 l_Page += 1
-                l_Image.Write(IO.Path.GetDirectoryName(p_SourcePDF) & "\" & IO.Path.GetFileNameWithoutExtension(p_SourcePDF) & "_" & l_Page.ToString & ".JPG")
+                l_Image.Write(IO.Path.GetDirectoryName(p_SourcePDF) & "/" & IO.Path.GetFileNameWithoutExtension(p_SourcePDF) & "_" & l_Page.ToString & ".JPG")
             Next
         End Using
     End Sub
