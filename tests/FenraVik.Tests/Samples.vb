@@ -48,10 +48,13 @@ Public Module Samples
         Return CType(p_Form.TabControl.TabPages("Strana" & p_Page).Controls("txt" & p_Id), ctlGet)
     End Function
 
+End Module
+
+Public Module Pdf
     ''' <summary>The text of a PDF as Debian's pdftotext reads it, pages separated by form feeds.</summary>
-    Public Function PdfText(ByVal p_File As String, Optional ByVal p_Options As String = "-layout") As String
+    Public Function Text(ByVal p_File As String, Optional ByVal p_Options As String = "-layout") As String
         Dim l_Start As New ProcessStartInfo("pdftotext", p_Options & " -enc UTF-8 """ & p_File & """ -") With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8}
+            .UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Global.System.Text.Encoding.UTF8}
         Using l_Process As Process = Process.Start(l_Start)
             Dim l_Text As String = l_Process.StandardOutput.ReadToEnd()
             l_Process.WaitForExit()
@@ -59,9 +62,24 @@ Public Module Samples
         End Using
     End Function
 
-    ''' <summary>The decompressed content stream of one PDF page.</summary>
-    Public Function PdfContent(ByVal p_File As String, ByVal p_Page As Integer) As String
+    ''' <summary>The decompressed content stream of one page.</summary>
+    Public Function Content(ByVal p_File As String, ByVal p_Page As Integer) As String
+        Return Global.System.Text.Encoding.GetEncoding(1252).GetString(New iTextSharp.text.pdf.PdfReader(p_File).GetPageContent(p_Page))
+    End Function
+
+    ''' <summary>The bytes of the picture laid on one page, as embedded.</summary>
+    Public Function Picture(ByVal p_File As String, ByVal p_Page As Integer) As Byte()
         Dim l_Reader As New iTextSharp.text.pdf.PdfReader(p_File)
-        Return Text.Encoding.GetEncoding(1252).GetString(l_Reader.GetPageContent(p_Page))
+        Dim l_Objects = l_Reader.GetPageN(p_Page).GetAsDict(iTextSharp.text.pdf.PdfName.Resources).GetAsDict(iTextSharp.text.pdf.PdfName.Xobject)
+        For Each l_Name As iTextSharp.text.pdf.PdfName In l_Objects.Keys
+            Return iTextSharp.text.pdf.PdfReader.GetStreamBytesRaw(CType(iTextSharp.text.pdf.PdfReader.GetPdfObject(l_Objects.Get(l_Name)), iTextSharp.text.pdf.PrStream))
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>The left and right edge, in points, of the first word on the page that is this text.</summary>
+    Public Function Edges(ByVal p_File As String, ByVal p_Word As String) As Double()
+        Dim l_Word = XElement.Parse(Text(p_File, "-bbox").Replace("<!DOCTYPE html PUBLIC ""-//W3C//DTD XHTML 1.0 Transitional//EN"" ""http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd"">", "")).Descendants().First(Function(e) e.Name.LocalName = "word" AndAlso e.Value = p_Word)
+        Return {CDbl(l_Word.@xMin), CDbl(l_Word.@xMax)}
     End Function
 End Module

@@ -34,6 +34,18 @@ Public Class Ui
         g_Actions.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) p_Action(CType(f, T))))
     End Sub
 
+    ''' <summary>
+    ''' Answers the next file dialog with this path, as a user who types it and presses Open or
+    ''' Save. Mono shows a FileDialog in a form of its own, DialogForm.
+    ''' </summary>
+    Public Sub ChooseFile(ByVal p_Dialog As FileDialog, ByVal p_Path As String)
+        g_Actions.Add(New KeyValuePair(Of Type, Action(Of Form))(GetType(CommonDialog).Assembly.GetType("System.Windows.Forms.CommonDialog+DialogForm"),
+            Sub(f)
+                CType(Field(p_Dialog, "fileNameComboBox"), ComboBox).Text = p_Path
+                Invoke(p_Dialog, "OnClickOpenSaveButton", Nothing, EventArgs.Empty)
+            End Sub))
+    End Sub
+
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
         For Each l_Form As Form In Application.OpenForms.Cast(Of Form).ToList()
             If g_Done.Contains(l_Form) OrElse Not l_Form.Visible Then Continue For
@@ -66,16 +78,17 @@ Public Class Ui
     ''' <summary>Processes the message queue until the condition holds, or fails after the time.</summary>
     Public Shared Sub PumpUntil(ByVal p_Condition As Func(Of Boolean), Optional ByVal p_Seconds As Integer = 30)
         Dim l_End As Date = Now.AddSeconds(p_Seconds)
-        While Not p_Condition()
+        Do
             If g_Failure IsNot Nothing Then
                 Dim l_Failure As Exception = g_Failure
                 g_Failure = Nothing
                 Throw New Exception("a step on a shown form failed", l_Failure)
             End If
+            If p_Condition() Then Return
             If Now > l_End Then Throw New TimeoutException("condition not reached")
             Application.DoEvents()
             Thread.Sleep(20)
-        End While
+        Loop
     End Sub
 
     Public Shared Sub Pump(ByVal p_Milliseconds As Integer)
@@ -104,8 +117,12 @@ Public Class Ui
 
     ''' <summary>Calls a non-public method, such as an event handler or the Onxxx that raises an event.</summary>
     Public Shared Function Invoke(ByVal p_Object As Object, ByVal p_Name As String, ParamArray p_Args As Object()) As Object
+        Dim l_Type As Type = p_Object.GetType()
+        While l_Type.GetMethod(p_Name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance) Is Nothing
+            l_Type = l_Type.BaseType
+        End While
         Try
-            Return p_Object.GetType().GetMethod(p_Name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(p_Object, p_Args)
+            Return l_Type.GetMethod(p_Name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).Invoke(p_Object, p_Args)
         Catch ex As TargetInvocationException
             Throw ex.InnerException
         End Try
@@ -113,5 +130,6 @@ Public Class Ui
 
     Public Sub Dispose() Implements IDisposable.Dispose
         g_Timer.Dispose()
+        PumpUntil(Function() True)
     End Sub
 End Class
