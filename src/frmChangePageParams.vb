@@ -226,6 +226,7 @@ Public Class frmChangePageParams
 
 
     Private Sub ConvertPDF(p_SourcePDF As String)
+        MagickNative.Load()
         Dim l_Settings As New MagickReadSettings()
         Dim l_Images As MagickImageCollection
         Dim l_Page As Integer

@@ -91,6 +91,13 @@ Public Class Ui
         Loop
     End Sub
 
+    ''' <summary>A mouse click on a button: the focus moves to it, so the box left is validated first.</summary>
+    Public Shared Sub Click(ByVal p_Button As Button)
+        p_Button.Focus()
+        Application.DoEvents()
+        p_Button.PerformClick()
+    End Sub
+
     Public Shared Sub Pump(ByVal p_Milliseconds As Integer)
         Dim l_End As Date = Now.AddMilliseconds(p_Milliseconds)
         While Now < l_End
