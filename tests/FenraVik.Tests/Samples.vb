@@ -26,6 +26,7 @@ Public Module Samples
     End Function
 
     Public Sub CopyTree(ByVal p_From As String, ByVal p_To As String)
+        Directory.CreateDirectory(p_To)
         For Each l_Dir As String In Directory.GetDirectories(p_From, "*", SearchOption.AllDirectories)
             Directory.CreateDirectory(l_Dir.Replace(p_From, p_To))
         Next
