@@ -10,7 +10,8 @@ Public Class ctlNewField
     End Sub
 
     Protected Overrides Sub OnPaintBackground(ByVal e As PaintEventArgs)
-        Dim l_Picture As PictureBox = TryCast(Parent.Controls("imgPodklad"), PictureBox)
+        ' A paint can still arrive after the rectangle has left the page.
+        Dim l_Picture As PictureBox = If(Parent Is Nothing, Nothing, TryCast(Parent.Controls("imgPodklad"), PictureBox))
         If l_Picture Is Nothing OrElse l_Picture.Image Is Nothing Then
             MyBase.OnPaintBackground(e)
             Return

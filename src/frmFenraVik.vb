@@ -1234,6 +1234,9 @@ Partial Public Class frmFenraVik
 
         Dim l_Nodes, l_MasterNodes, l_SubNodes As XmlNode
 
+        ' The designer's placeholder page is removed before the real pages come: under Mono the
+        ' page selected after removing it would not show.
+        Me.TabControl.TabPages.RemoveByKey("TabPage1")
         For Each l_Nodes In _MainXML.SelectNodes("Formular/Pages")
             Me.AddPage(CType(l_Nodes, XmlElement))
         Next l_Nodes
@@ -1271,8 +1274,6 @@ Partial Public Class frmFenraVik
         ' Loading the values fired TextChanged and set g_Changed, so both flags are cleared here.
         Me.g_Changed = False
         Me.g_ChangeFormular = False
-        ' The designer's placeholder page is removed once the real pages exist.
-        Me.TabControl.TabPages.RemoveByKey("TabPage1")
 
         ' Náhled podkladu
         If Me.itmPodklad.Enabled Then Me.itmPodklad.PerformClick()

@@ -18,7 +18,7 @@ pkill -f stubs/vendor/server.py
 for _ in $(seq 50); do (echo > /dev/tcp/127.0.0.1/80) 2>/dev/null && break; sleep 0.2; done
 
 cd tests/FenraVik.Tests/bin/Debug/net48
-mono xunit.console.exe FenraVik.Tests.dll -parallel none -noshadow 2>&1 | grep -v "Gtk-WARNING\|fallback 'C' locale" | tee /tmp/fenravik-tests.log
+timeout 1500 mono xunit.console.exe FenraVik.Tests.dll -parallel none -noshadow 2>&1 | grep -v "Gtk-WARNING\|fallback 'C' locale" | tee /tmp/fenravik-tests.log
 summary=$(grep -o "Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*" /tmp/fenravik-tests.log | tail -1)
 total=$(echo "$summary" | sed 's/Total: \([0-9]*\).*/\1/')
 errors=$(echo "$summary" | sed 's/.*Errors: \([0-9]*\).*/\1/')
