@@ -259,8 +259,9 @@ Public Class frmChangePageParams
             If IO.Path.GetExtension(GetImage.FileName).ToUpper.EndsWith("PDF") Then
                 ConvertPDF(GetImage.FileName)
                 ' This path matches what ConvertPDF writes for a one-page PDF; pages of a longer
-                ' PDF are written with _1, _2 ... suffixes instead.
+                ' PDF are written with _1, _2 ... suffixes instead, and the new page takes the first.
                 l_Path = IO.Path.ChangeExtension(l_Path, "JPG")
+                If Not IO.File.Exists(l_Path) Then l_Path = IO.Path.ChangeExtension(l_Path, Nothing) & "_1.JPG"
             End If
             l_Output = txtOutputName.Text.Trim & ".jpg"
             ClearImage(l_Output, l_Path)

@@ -223,6 +223,30 @@ Public Class EditModeTests
     End Sub
 
     <Fact>
+    Public Sub ATwoPagePdfGivesAJpgForEachPageAndTheNewPageTakesTheFirst()
+        Dim l_Pdf As String = Path.Combine(Path.GetTempPath(), "fenravik-two.pdf")
+        Dim l_Maker As New EkoSoftPDF.clsPDF(New iTextSharp.text.Rectangle(60, 80))
+        l_Maker.PutImage(Path.Combine(Samples.Base, "samples", "forms", "DEMO", "DEMO2.jpg"))
+        l_Maker.NewPage()
+        l_Maker.PutImage(Path.Combine(Samples.Base, "samples", "forms", "OLD", "OLDb.jpg"))
+        l_Maker.SavePDF(l_Pdf)
+        Using l_Ui As New Ui, l_Form = EditDemo()
+            l_Ui.Answer(DialogResult.No)
+            l_Ui.OnForm(Of frmChangePageParams)(Sub(d)
+                                                    d.txtOutputName.Text = "DVA"
+                                                    l_Ui.ChooseFile(d.GetImage, l_Pdf)
+                                                    Ui.Click(d.btnPC)
+                                                    Assert.Equal("DVA.jpg", d.cmbImageFull.SelectedItem)
+                                                    Shut(d)
+                                                End Sub)
+            Ui.Invoke(l_Form.Panel1, "OnMouseUp", Mouse(5, 5))
+        End Using
+        Assert.True(File.Exists(Path.Combine(Path.GetTempPath(), "fenravik-two_2.JPG")))
+        Assert.Equal(New Bitmap(Path.Combine(Path.GetTempPath(), "fenravik-two_1.JPG")).Size, New Bitmap(Path.Combine(Samples.FormsDir(), "DEMO", "DVA.jpg")).Size)
+        Assert.False(File.Exists(Path.Combine(Samples.FormsDir(), "DEMO", "_DVA.jpg")))
+    End Sub
+
+    <Fact>
     Public Sub SavedLayoutChangesShowWhenTheFormReopens()
         Using l_Ui As New Ui
             Dim l_Form = EditDemo()
