@@ -84,9 +84,10 @@ Public Class ControlTests
             l_Form.Controls.Add(l_Check)
             l_Form.Show()
             Ui.Pump(200)
-            l_Text.Focus()
-            SendKeys.SendWait("abc")
-            Ui.Pump(200)
+            ' The keys reach the text box as the window system delivers them, as WM_CHAR messages.
+            For Each l_Key As Char In "abc"
+                Ui.Invoke(l_Text._MyTextBox, "WndProc", Message.Create(l_Text._MyTextBox.Handle, &H102, New IntPtr(AscW(l_Key)), IntPtr.Zero))
+            Next
             Assert.Equal("abc", l_Text.Text)
             Assert.True(l_Text.Visible)
             l_Check.MaxChars = 1
