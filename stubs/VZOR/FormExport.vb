@@ -1,3 +1,5 @@
+' Sample form assembly, a stand-in for a vendor's: the export class that FenraVik creates for
+' Soubor -> XML.
 Imports System.Xml
 
 ''' <summary>
