@@ -82,6 +82,7 @@ Namespace Global.EkoSoftPDF
         ''' Writes the text inside the area, aligned 0 left, 1 centre or 2 right. Lines separated by
         ''' CrLf stay separate, and a line wider than the area wraps; one line is centred in the
         ''' area's height, several start at its top. Courier prints Czech letters through CP1250.
+        ''' The last two arguments are "" and True at every call and change nothing.
         ''' </summary>
         Public Sub PutTextArea(ByVal p_Text As String, ByVal p_Area As System.Drawing.Rectangle, ByVal p_Font As CurentlyFont, ByVal p_Align As Integer, ByVal p_Reserved As String, ByVal p_Clip As Boolean)
             Dim l_Font As BaseFont = BaseFont.CreateFont(If(p_Font.Style = FontStyles.Bold, BaseFont.COURIER_BOLD, BaseFont.COURIER), BaseFont.CP1250, BaseFont.NOT_EMBEDDED)
