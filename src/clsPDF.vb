@@ -86,11 +86,11 @@ Namespace Global.EkoSoftPDF
         ''' </summary>
         Public Sub PutTextArea(ByVal p_Text As String, ByVal p_Area As System.Drawing.Rectangle, ByVal p_Font As CurentlyFont, ByVal p_Align As Integer, ByVal p_Reserved As String, ByVal p_Clip As Boolean)
             Dim l_Font As BaseFont = BaseFont.CreateFont(If(p_Font.Style = FontStyles.Bold, BaseFont.COURIER_BOLD, BaseFont.COURIER), BaseFont.CP1250, BaseFont.NOT_EMBEDDED)
-            Dim l_Spacing As Single = p_Font.Spacing / 10 / MmPerPoint
-            Dim l_Left As Single = p_Area.Left / 10 / MmPerPoint
-            Dim l_Width As Single = p_Area.Width / 10 / MmPerPoint
-            Dim l_Top As Single = g_Document.PageSize.Height - p_Area.Top / 10 / MmPerPoint
-            Dim l_Height As Single = p_Area.Height / 10 / MmPerPoint
+            Dim l_Spacing As Single = Points(p_Font.Spacing)
+            Dim l_Left As Single = Points(p_Area.Left)
+            Dim l_Width As Single = Points(p_Area.Width)
+            Dim l_Top As Single = g_Document.PageSize.Height - Points(p_Area.Top)
+            Dim l_Height As Single = Points(p_Area.Height)
             Dim l_Lines As New List(Of String)
             Dim l_Baseline As Single
             Dim l_X As Single
@@ -99,11 +99,13 @@ Namespace Global.EkoSoftPDF
             For Each l_Line As String In p_Text.Replace(vbCrLf, vbLf).Split(CChar(vbLf))
                 Do
                     Dim l_Fit As Integer = l_Line.Length
+                    Dim l_Space As Integer
                     While l_Fit > 1 AndAlso TextWidth(l_Line.Substring(0, l_Fit), l_Font, p_Font.Size, l_Spacing) > l_Width
                         l_Fit -= 1
                     End While
                     ' A wrapped line breaks after its last space when there is one.
-                    If l_Fit < l_Line.Length AndAlso l_Line.LastIndexOf(" "c, l_Fit - 1) > 0 Then l_Fit = l_Line.LastIndexOf(" "c, l_Fit - 1) + 1
+                    l_Space = l_Line.LastIndexOf(" "c, l_Fit - 1)
+                    If l_Fit < l_Line.Length AndAlso l_Space > 0 Then l_Fit = l_Space + 1
                     l_Lines.Add(l_Line.Substring(0, l_Fit).TrimEnd)
                     l_Line = l_Line.Substring(l_Fit)
                 Loop While l_Line <> ""
@@ -130,6 +132,11 @@ Namespace Global.EkoSoftPDF
                 .RestoreState()
             End With
         End Sub
+
+        ''' <summary>Layout units, tenths of a millimetre, in points.</summary>
+        Private Function Points(ByVal p_Units As Single) As Single
+            Return p_Units / 10 / MmPerPoint
+        End Function
 
         Private Function TextWidth(ByVal p_Text As String, ByVal p_Font As BaseFont, ByVal p_Size As Single, ByVal p_Spacing As Single) As Single
             Return p_Font.GetWidthPoint(p_Text, p_Size) + p_Spacing * p_Text.Length
