@@ -1380,8 +1380,6 @@ Partial Public Class frmFenraVik
         ' Handlers run in the order added, so the group is updated before the form recalculates.
         AddHandler l_Ctrl.TextChanged, AddressOf txtSwitch_Click
         AddHandler l_Ctrl.TextChanged, AddressOf Txt_TextChanged
-        AddHandler l_Ctrl.MouseEnter, AddressOf txtSwitch_MouseEnter
-        AddHandler l_Ctrl.MouseLeave, AddressOf txtSwitch_MouseLeave
 
     End Sub
 

@@ -1,6 +1,6 @@
 #!/bin/bash
 # Builds FenraVik, its stand-ins and its tests, starts what the tests need when it is not running
-# (Xvfb; the vendor stand-in, always started afresh on $FENRAVIK_VENDOR_ROOT) and runs every test
+# (Xvfb; the vendor stand-in on $FENRAVIK_VENDOR_ROOT, stopped again at the end) and runs every test
 # under Mono. Ends with the line "N passed, N failed".
 set -u
 cd "$(dirname "$0")/.."
@@ -13,8 +13,9 @@ if [ -z "${DISPLAY:-}" ]; then
   export DISPLAY=:99
   sleep 2
 fi
-pkill -f stubs/vendor/server.py
 /usr/bin/python3 stubs/vendor/server.py "$FENRAVIK_VENDOR_ROOT" > /tmp/fenravik-vendor.log 2>&1 &
+vendor=$!
+trap 'kill $vendor 2>/dev/null' EXIT
 for _ in $(seq 50); do (echo > /dev/tcp/127.0.0.1/80) 2>/dev/null && break; sleep 0.2; done
 
 cd tests/FenraVik.Tests/bin/Debug/net48

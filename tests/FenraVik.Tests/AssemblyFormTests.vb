@@ -4,8 +4,9 @@ Public Class AssemblyFormTests
     ''' <summary>Opens the sample data file, with the output marker that enables Soubor -> XML.</summary>
     Private Function OpenVzor() As frmFenraVik
         Samples.Prepare()
-        Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Application.CompanyName, "VZOR.xml"))
-        File.WriteAllText(Path.Combine(Path.GetTempPath(), Application.CompanyName, "VZOR.xml", "VZOR_OUT.XML"), "")
+        ' Where the program looks for it: its own temp folder, CESTY.Temp.
+        Directory.CreateDirectory(CESTY.Temp & "VZOR.xml")
+        File.WriteAllText(CESTY.Temp & "VZOR.xml\VZOR_OUT.XML", "")
         If File.Exists(g_Out) Then File.Delete(g_Out)
         Return OpenForm("VZOR.xml")
     End Function

@@ -190,7 +190,7 @@ Public Class EditModeTests
 
     <Fact>
     Public Sub ANewPageComesFromAPdfAndAppearsAsATab()
-        Dim l_Pdf As String = Path.Combine(Path.GetTempPath(), "fenravik-page.pdf")
+        Dim l_Pdf As String = Path.Combine(Samples.NewFolder(), "fenravik-page.pdf")
         Dim l_Maker As New EkoSoftPDF.clsPDF(New iTextSharp.text.Rectangle(60, 80))
         l_Maker.PutImage(Path.Combine(Samples.Base, "samples", "forms", "DEMO", "DEMO2.jpg"))
         l_Maker.SavePDF(l_Pdf)
@@ -224,7 +224,7 @@ Public Class EditModeTests
 
     <Fact>
     Public Sub ATwoPagePdfGivesAJpgForEachPageAndTheNewPageTakesTheFirst()
-        Dim l_Pdf As String = Path.Combine(Path.GetTempPath(), "fenravik-two.pdf")
+        Dim l_Pdf As String = Path.Combine(Samples.NewFolder(), "fenravik-two.pdf")
         Dim l_Maker As New EkoSoftPDF.clsPDF(New iTextSharp.text.Rectangle(60, 80))
         l_Maker.PutImage(Path.Combine(Samples.Base, "samples", "forms", "DEMO", "DEMO2.jpg"))
         l_Maker.NewPage()
@@ -241,8 +241,8 @@ Public Class EditModeTests
                                                 End Sub)
             Ui.Invoke(l_Form.Panel1, "OnMouseUp", Mouse(5, 5))
         End Using
-        Assert.True(File.Exists(Path.Combine(Path.GetTempPath(), "fenravik-two_2.JPG")))
-        Assert.Equal(New Bitmap(Path.Combine(Path.GetTempPath(), "fenravik-two_1.JPG")).Size, New Bitmap(Path.Combine(Samples.FormsDir(), "DEMO", "DVA.jpg")).Size)
+        Assert.True(File.Exists(Path.Combine(Path.GetDirectoryName(l_Pdf), "fenravik-two_2.JPG")))
+        Assert.Equal(New Bitmap(Path.Combine(Path.GetDirectoryName(l_Pdf), "fenravik-two_1.JPG")).Size, New Bitmap(Path.Combine(Samples.FormsDir(), "DEMO", "DVA.jpg")).Size)
         Assert.False(File.Exists(Path.Combine(Samples.FormsDir(), "DEMO", "_DVA.jpg")))
     End Sub
 

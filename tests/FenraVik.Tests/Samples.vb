@@ -11,8 +11,7 @@ Public Module Samples
 
     ''' <summary>Copies the sample forms afresh and returns a new data folder set as EkoSoftDir.</summary>
     Public Function Prepare() As String
-        Dim l_Data As String = Path.Combine(Path.GetTempPath(), "fenravik-test-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(l_Data)
+        Dim l_Data As String = NewFolder()
         For Each l_Form As String In {"DEMO", "OLD", "VZOR"}
             If Directory.Exists(Path.Combine(FormsDir(), l_Form)) Then Directory.Delete(Path.Combine(FormsDir(), l_Form), True)
         Next
@@ -23,6 +22,13 @@ Public Module Samples
         Environment.SetEnvironmentVariable("EkoSoftDir", l_Data)
         FenraVik.My.MySettings.Default.Item("cPdfReader") = Path.Combine(Base, "PdfReader.exe")
         Return l_Data
+    End Function
+
+    ''' <summary>A new empty folder in the temp folder, for one test's files.</summary>
+    Public Function NewFolder() As String
+        Dim l_Folder As String = Path.Combine(Path.GetTempPath(), "fenravik-test-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(l_Folder)
+        Return l_Folder
     End Function
 
     Public Sub CopyTree(ByVal p_From As String, ByVal p_To As String)

@@ -75,6 +75,23 @@ Public Class StarterTests
     End Sub
 
     <Fact>
+    Public Sub AClickOnASwitchOptionSelectsItAndClearsTheRestOfItsGroup()
+        Samples.Prepare()
+        Using l_Ui As New Ui, l_Form = OpenForm("Formulář", "DEMO.xml")
+            Dim l_Sw1 As ctlGet = Field(l_Form, "1", "SW1"), l_Sw2 As ctlGet = Field(l_Form, "1", "SW2")
+            Dim l_Isw1 As ctlGet = Field(l_Form, "1", "ISW1"), l_Isw2 As ctlGet = Field(l_Form, "1", "ISW2")
+            ' A mouse click lands on the option's text box; a wider option shows a label over it.
+            Ui.Invoke(l_Sw2._MyTextBox, "OnClick", EventArgs.Empty)
+            Assert.Equal({" ", "X"}, {l_Sw1.Text, l_Sw2.Text})
+            ' An InverseSwitch marks the selected option blank and the others with X.
+            Ui.Invoke(l_Isw2._MyLabel, "OnClick", EventArgs.Empty)
+            Assert.Equal({"XXX", "   "}, {l_Isw1.Text, l_Isw2.Text})
+            Ui.Invoke(l_Sw2._MyTextBox, "OnClick", EventArgs.Empty)
+            Assert.Equal({" ", " "}, {l_Sw1.Text, l_Sw2.Text})
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub OldPdtPagesAreConvertedAndFilledFromPdu()
         Samples.Prepare()
         Using l_Ui As New Ui, l_Form = OpenForm("Formulář", "OLDa.pdt", "OLDb.pdt")
