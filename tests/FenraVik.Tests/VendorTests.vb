@@ -33,15 +33,13 @@ Public Class VendorTests
     <Fact>
     Public Sub ANewerVersionIsDownloadedInstalledAndReported()
         ' The update ends the program, so it runs as its own process from a copy of the program.
-        Dim l_App As String = Path.Combine(Path.GetTempPath(), "fenravik-app-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(l_App)
+        Dim l_App As String = Samples.NewFolder()
         For Each l_File In Directory.GetFiles(Samples.Base, "*.dll").Concat({Path.Combine(Samples.Base, "FenraVik.exe")})
             File.Copy(l_File, Path.Combine(l_App, Path.GetFileName(l_File)))
         Next
         Vendor.Reset()
         Vendor.Offer(Vendor.Moved(Vendor.ProgramVersion, 3, 1))
-        Dim l_Zip As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(l_Zip)
+        Dim l_Zip As String = Samples.NewFolder()
         File.Copy(Path.Combine(Samples.Base, "samples", "PelvoVexInstall.Exe"), Path.Combine(l_Zip, "PelvoVexInstall.Exe"))
         File.WriteAllText(Path.Combine(l_Zip, "NOTICE.txt"), "new build")
         Call New FastZip().CreateZip(Path.Combine(Vendor.Update, "__INSTALL.ZIP"), l_Zip, False, "")
