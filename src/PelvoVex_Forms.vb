@@ -74,7 +74,7 @@ Public Class PelvoVex_Forms
         Dim ftpRequest As System.Net.FtpWebRequest
         Dim ret As Date = Nothing
         If Not p_SubDir.EndsWith("/") Then p_SubDir &= "/"
-        ftpRequest = DirectCast(System.Net.WebRequest.Create("ftp://www.formsvendor.example/www/download/" & p_SubDir & "/" & Path.GetFileName(p_FileName)), System.Net.FtpWebRequest)
+        ftpRequest = DirectCast(System.Net.WebRequest.Create("ftp://www.formsvendor.example/www/download/" & p_SubDir & Path.GetFileName(p_FileName)), System.Net.FtpWebRequest)
         ' Change this to the address of the FTP site 
         ' you are polling 
         ftpRequest.Method = "MDTM"
@@ -228,11 +228,13 @@ Public Class PelvoVex_Forms
                 Me.Close()
             End If
 
-            While File.Exists(CESTY.AppPath & "\PelvoVexInstall.exe")
+            ' Waits up to 30 seconds for the installer to end and let its file go.
+            Dim l_Konec As Date = Now.AddSeconds(30)
+            While File.Exists(CESTY.AppPath & "PelvoVexInstall.exe") AndAlso Now < l_Konec
                 Try
                     File.Delete(CESTY.AppPath & "PelvoVexInstall.exe")
                 Catch ex As Exception
-
+                    Threading.Thread.Sleep(100)
                 End Try
             End While
         End If

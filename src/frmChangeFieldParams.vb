@@ -14,10 +14,10 @@ Public Class frmChangeFieldParams
                 Return MyBase.Value
             End Get
             Set(ByVal value As Object)
-                ' Zero or negative values, and values equal to the current one, are ignored, so a
-                ' field read as "" or "0" keeps whatever the control held before. The base setter
-                ' still throws for values outside Minimum and Maximum.
-                If MyBase.Value <> value AndAlso value > 0 Then
+                ' Values below Minimum, and values equal to the current one, are ignored, so a
+                ' field read as "" keeps whatever the control held before when its Minimum is 1.
+                ' The base setter still throws for values above Maximum.
+                If MyBase.Value <> value AndAlso value >= MyBase.Minimum Then
                     MyBase.Value = value
                     OnValueChanged(New System.EventArgs())
                 End If
@@ -80,10 +80,11 @@ Public Class frmChangeFieldParams
 
         If g_XML.Name = "Option" Then
             FillCmbMaster("Switch|InverseSwitch")
-            ' For an option, the combos show the group's Id and the group's Switch or
-            ' InverseSwitch type, replacing the option's own Check type set above.
-            cmbMaster.SelectedItem = g_XML.ParentNode.Attributes("Id").Value
+            ' For an option, the combos show the group's Switch or InverseSwitch type, replacing
+            ' the option's own Check type set above, and the group's Id; the type comes first
+            ' because its change refills the group combo.
             cmbTYPE.SelectedItem = g_XML.ParentNode.Attributes("Type").Value
+            cmbMaster.SelectedItem = g_XML.ParentNode.Attributes("Id").Value
             chkSvazane.Enabled = True
         Else
             chkSvazane.Enabled = False
@@ -94,7 +95,6 @@ Public Class frmChangeFieldParams
         ' A missing NumRows reads as "" and Val gives 0; the floor of 1 matches the control's
         ' Minimum.
         txtNumRows.Value = Math.Max(1, Val(GetPar("NumRows")))
-        txtFontSize.Value = Val(GetPar("FontSize"))
         txtLeft.Value = Val(GetPar("Left"))
         txtTop.Value = Val(GetPar("Top"))
         txtWidth.Value = Val(GetPar("Width"))
@@ -102,6 +102,9 @@ Public Class frmChangeFieldParams
         ' unchanged, and MaxChars below is clamped to the Maximum this sets.
         CalculateMaxChars()
         txtHeight.Value = Val(GetPar("Height"))
+        ' After the height, which sets the font size's Maximum; clamped because the base setter
+        ' throws above it.
+        txtFontSize.Value = Math.Min(Val(GetPar("FontSize")), txtFontSize.Maximum)
         txtID.Text = GetPar("Id")
         txtID.Enabled = False
         cmbAlignment.SelectedItem = GetPar("Alignment")
@@ -470,7 +473,7 @@ Public Class frmChangeFieldParams
     Private Sub txtID_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtID.Validating
         ' Only Field children of the Pages element are checked, not switch options or other pages.
         ' On a clash the text is cleared and focus stays.
-        If g_XML.SelectNodes("Field[@Id='" + sender.text + "']").Count > 0 Then
+        If g_XML.SelectNodes("Field[@Id='" + sender.text.Trim + "']").Count > 0 Then
             MessageBox.Show("Toto Id již existuje!", Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             sender.Text = ""
             e.Cancel = True
@@ -666,6 +669,7 @@ Public Class frmChangeFieldParams
                 txtExpresion.Enabled = True
 
         End Select
+        EnableNew()
     End Sub
 
     Private Sub txtSource_TextChanged(sender As Object, e As EventArgs) Handles txtSource.TextChanged

@@ -11,7 +11,7 @@ Public Class frmChangePageParams
 
     Private Sub txtID_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtID.Validating
         ' A duplicate ID is blanked and Cancel keeps focus in the box until a free ID is entered.
-        If g_XML.SelectNodes("Pages[@Id='" & sender.text & "']").Count > 0 Then
+        If g_XML.SelectNodes("Pages[@Id='" & sender.text.Trim & "']").Count > 0 Then
             MessageBox.Show("Toto Id již existuje!", Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             sender.Text = ""
             e.Cancel = True

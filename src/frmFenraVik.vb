@@ -627,7 +627,7 @@ Partial Public Class frmFenraVik
     Private Sub FTPUpload(ByVal p_SubDir As String, ByVal p_FileName As String)
 
         If Not p_SubDir.EndsWith("/") Then p_SubDir = p_SubDir + "/"
-        Dim request As System.Net.FtpWebRequest = CType(System.Net.FtpWebRequest.Create("ftp://files.forms.example/www/download/" + p_SubDir + "/" + System.IO.Path.GetFileName(p_FileName)), System.Net.FtpWebRequest)
+        Dim request As System.Net.FtpWebRequest = CType(System.Net.FtpWebRequest.Create("ftp://files.forms.example/www/download/" + p_SubDir + System.IO.Path.GetFileName(p_FileName)), System.Net.FtpWebRequest)
         request.Method = System.Net.WebRequestMethods.Ftp.UploadFile
 
         request.UseBinary = True
@@ -1145,6 +1145,9 @@ Partial Public Class frmFenraVik
 #Region " Zruseni/Konec programu "
     Private Sub FenraVik_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim l_DialogResult As DialogResult
+
+        ' A start that Load cancelled has no form to write or ask about.
+        If Me.g_RunMode = RunAction.Cancel Then Return
 
         ' Every close attempt writes HomeDir\file.pdf first, even when the close is then
         ' cancelled.
@@ -1810,11 +1813,19 @@ Partial Public Class frmFenraVik
                 Dim l_data As XmlNode
                 Dim l_nazev As String
                 Dim l_Array() As String
+                Dim l_SecId As XmlNode
+                Dim l_Radek As Integer
                 For Each l_data In _MainData.SelectNodes("Formular/Pages")
                     l_nazev = CType(l_data, XmlNode).Attributes("FileName").Value
-                    ReDim l_Array(CType(l_data, XmlNode).ChildNodes.Count)
+                    ' Each value goes to the line its field's SecId "Form_<line>" names, as
+                    ' ConvertPdu reads it; a field without a SecId has no line.
+                    l_Array = New String() {}
                     For l_j As Integer = 0 To CType(l_data, XmlNode).ChildNodes.Count - 1
-                        l_Array(l_j) = CType(l_data, XmlNode).ChildNodes(l_j).InnerText.Trim.Replace(vbCrLf, "|")
+                        l_SecId = _MainXML.SelectSingleNode("/Formular/Pages[@Id='" & l_data.Attributes("Id").Value & "']//*[@Id='" & l_data.ChildNodes(l_j).Attributes("Id").Value & "']/@SecId")
+                        If l_SecId Is Nothing Then Continue For
+                        l_Radek = CInt(l_SecId.Value.Substring(5)) - 1
+                        If l_Radek >= l_Array.Length Then ReDim Preserve l_Array(l_Radek)
+                        l_Array(l_Radek) = CType(l_data, XmlNode).ChildNodes(l_j).InnerText.Trim.Replace(vbCrLf, "|")
                     Next
 
                     System.IO.File.WriteAllLines(l_nazev, l_Array, System.Text.Encoding.GetEncoding(1250))

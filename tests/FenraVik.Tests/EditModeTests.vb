@@ -73,6 +73,24 @@ Public Class EditModeTests
     End Sub
 
     <Fact>
+    Public Sub AFieldWithALargeFontOpensWithItsFontSize()
+        Using l_Ui As New Ui, l_Form = EditDemo()
+            Dim l_Name As ctlGet = Field(l_Form, "1", "NAME")
+            Layout(l_Name).SetAttribute("Height", "200")
+            Layout(l_Name).SetAttribute("FontSize", "45")
+            Dim l_Shown As Decimal = 0
+            l_Ui.OnForm(Of frmChangeFieldParams)(Sub(d)
+                                                     l_Shown = d.txtFontSize.Value
+                                                     Shut(d)
+                                                 End Sub)
+            ClickField(l_Name)
+            l_Form.itmOprava.PerformClick()
+            Assert.Equal(45D, l_Shown)
+            Assert.Equal("45", Layout(l_Name).GetAttribute("FontSize"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ZrusitDeletesAFieldAndASwitchGroupWithItsLastOption()
         Using l_Ui As New Ui, l_Form = EditDemo()
             Dim l_Page As XmlNode = Layout(Field(l_Form, "1", "ICO")).ParentNode
@@ -126,6 +144,22 @@ Public Class EditModeTests
             Assert.Equal("200000000.00", Field(l_Form, "1", "NEW6").Text)
             Assert.Equal(Field(l_Form, "1", "NAME").Text, Field(l_Form, "1", "NEW7").Text)
             Assert.Equal("InverseSwitch", l_Page.SelectSingleNode("Field[@Id='GROUP10']").Attributes("Type").Value)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheCreateButtonWaitsForWhatTheChosenTypeNeeds()
+        Using l_Ui As New Ui, l_Form = EditDemo()
+            Dim l_States As New List(Of Boolean)
+            Drag(l_Ui, l_Form, New Point(40, 300), New Point(160, 320),
+                 Sub(d)
+                     d.txtID.Text = "NEW"
+                     For Each l_Type In {"Text", "Copy", "List", "Text"}
+                         d.cmbTYPE.SelectedItem = l_Type
+                         l_States.Add(d.btnNew.Enabled)
+                     Next
+                 End Sub)
+            Assert.Equal({True, False, False, True}, l_States)
         End Using
     End Sub
 

@@ -105,4 +105,38 @@ Public Class StarterTests
             Assert.Equal("0.00", Field(l_Form, "2", "FORM_3").Text)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub OldPdtDataAreSavedBackToTheLinesTheyCameFrom()
+        Dim l_Data As String = Samples.Prepare()
+        ' A blank line after the first record of the page description, whose first line is its
+        ' header, leaves the second line of the data file empty.
+        For Each l_File In {Path.Combine(Samples.FormsDir(), "OLD", "OLDa.pdt"), Path.Combine(l_Data, "OLDa.pdu")}
+            Dim l_Lines As List(Of String) = File.ReadAllLines(l_File, Global.System.Text.Encoding.GetEncoding(1250)).ToList()
+            l_Lines.Insert(If(l_File.EndsWith(".pdt"), 2, 1), "")
+            File.WriteAllLines(l_File, l_Lines, Global.System.Text.Encoding.GetEncoding(1250))
+        Next
+        Using l_Ui As New Ui
+            Dim l_Form = OpenForm("Formulář", "OLDa.pdt", "OLDb.pdt")
+            Assert.Equal("100.25", Field(l_Form, "1", "FORM_2").Text)
+            Field(l_Form, "1", "FORM_1").Text = "Eva Malá"
+            l_Ui.Answer(DialogResult.Yes)
+            l_Form.Close()
+            Ui.PumpUntil(Function() l_Form.IsDisposed)
+        End Using
+        Dim l_Saved As String() = File.ReadAllLines(Path.Combine(l_Data, "OLDa.pdu"), Global.System.Text.Encoding.GetEncoding(1250))
+        Assert.Equal(11, l_Saved.Length)
+        Assert.Equal({"Eva Malá", "", "100.25", "50.00"}, l_Saved.Take(4))
+        Assert.Equal("Text ve více|řádcích", l_Saved(10))
+    End Sub
+
+    <Fact>
+    Public Sub TheFormWindowStartedWithoutAFormSaysSoAndCloses()
+        Using l_Ui As New Ui, l_Form As New frmFenraVik
+            ' As the starter opens it, with no arguments to hand on.
+            l_Form.CmdLines = New String() {}
+            l_Form.ShowDialog()
+            Assert.Equal({"Nelze spouštět samostatně!"}, l_Ui.Messages)
+        End Using
+    End Sub
 End Class
