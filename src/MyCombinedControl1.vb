@@ -187,7 +187,9 @@ Public Class MyCombinedControl1
             SetColors()
             If Me.Enabled Then
                 ' g_OldFormat holds the last format other than Custom, so re-enabling restores the
-                ' format in use before.
+                ' format in use before, and the native drawing.
+                Me.SetStyle(ControlStyles.UserPaint, False)
+                Me.UpdateStyles()
                 Format = g_OldFormat
 
             Else
@@ -447,7 +449,9 @@ Public Class MyCombinedControl1
                     ' The second field is appended after one space and trimmed.
                     MyString = MyString & " " & Me.Items(e.Index)(Me.DisplaySecondFieldMember).ToString.Trim
                 End If
-                e.Graphics.DrawString(MyString, Me.DropDownFont, New SolidBrush(e.ForeColor), e.Bounds)
+                Using MyBrush As New SolidBrush(e.ForeColor)
+                    e.Graphics.DrawString(MyString, Me.DropDownFont, MyBrush, e.Bounds)
+                End Using
             End If
         End Sub
 
@@ -460,6 +464,7 @@ Public Class MyCombinedControl1
                 MyGraphic = Me.CreateGraphics
                 e.ItemHeight = MyGraphic.MeasureString(MyString, Me.DropDownFont).Height
                 e.ItemWidth = MyGraphic.MeasureString(MyString, Me.DropDownFont).Width
+                MyGraphic.Dispose()
                 MyBase.OnMeasureItem(e)
             End If
         End Sub
@@ -600,7 +605,7 @@ Public Class MyCombinedControl1
     Public Class MyNumericBox
         Inherits MyTextBox
 
-        Private _Precision As Decimal
+        Private _Precision As Decimal = 10.2D
         Protected Friend g_NumberFormat As Globalization.NumberFormatInfo
 
         Public Property Precision As Decimal
@@ -641,8 +646,8 @@ Public Class MyCombinedControl1
             g_NumberFormat = DirectCast(Globalization.CultureInfo.CurrentCulture.NumberFormat.Clone(), Globalization.NumberFormatInfo)
             g_NumberFormat = DirectCast(Globalization.CultureInfo.CurrentCulture.NumberFormat.Clone(), Globalization.NumberFormatInfo)
             g_NumberFormat.NumberGroupSeparator = ""
-            ' Precision is still 0 here, so the box starts with no decimals and MaxLength 0 until
-            ' Precision is assigned.
+            ' Precision starts at 10.2, the outer control's default, so the box starts with 2 decimals
+            ' and MaxLength 10.
             g_NumberFormat.NumberDecimalDigits = (Precision Mod 1) * 10
             Me.MaxLength = CInt(Int(Precision))
         End Sub
@@ -1140,13 +1145,13 @@ Public Class MyCombinedControl1
         End Get
         Set(value As String)
             ' Assigning the current value does nothing. A new value also fills the second box from
-            ' the selected row when a view exists.
+            ' the selected row when a view exists and a row is selected.
             If _DropDownOtherField <> value Then
                 _DropDownOtherField = value
                 _MyDropDownBox.DisplaySecondFieldMember = value
                 ' The second box is shown even when value is "".
                 _MySecondBox.Visible = True
-                If (value <> "") AndAlso (Not IsNothing(g_DataView)) Then
+                If (value <> "") AndAlso (Not IsNothing(g_DataView)) AndAlso (Not IsNothing(SelectedDropDownRecord)) Then
                     _MySecondBox.Text = SelectedDropDownRecord(DropDownOtherField)
                 End If
             End If
@@ -1204,9 +1209,8 @@ Public Class MyCombinedControl1
      System.ComponentModel.DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)>
     Public Property Checked As Boolean
         Get
-            ' True only when the text is exactly a single "X". The change handler instead tests
-            ' StartsWith("X").
-            Return (ControlType = MyControlType.CheckBox) AndAlso (_MyCheckBox.Text = "X")
+            ' True when the text starts with "X", as the change handler tests it.
+            Return (ControlType = MyControlType.CheckBox) AndAlso _MyCheckBox.Text.ToUpper.StartsWith("X")
         End Get
         Set(value As Boolean)
             If ControlType = MyControlType.CheckBox Then
@@ -1246,7 +1250,9 @@ Public Class MyCombinedControl1
         Set(value As Integer)
             _MaxChars = value
             ' The drop-down width fits value "X" characters in DropDownFont, never fewer than one.
-            _MyDropDownBox.DropDownWidth = _MyDropDownBox.CreateGraphics().MeasureString(StrDup(Math.Max(value, 1), "X"), Me.DropDownFont).Width
+            Using MyGraphic As Graphics = _MyDropDownBox.CreateGraphics()
+                _MyDropDownBox.DropDownWidth = MyGraphic.MeasureString(StrDup(Math.Max(value, 1), "X"), Me.DropDownFont).Width
+            End Using
             _MyTextBox.MaxLength = value
             _MyTextBoxDigits.MaxLength = value
             _MyCheckBox.MaxLength = value
@@ -1281,8 +1287,8 @@ Public Class MyCombinedControl1
             Return _Precision
         End Get
         Set(value As Double)
-            ' Assigning the value already stored does nothing. The inner box therefore receives
-            ' only values that differ from the stored one, starting from 10.2.
+            ' Assigning the value already stored does nothing. The inner box starts from the same
+            ' 10.2 and receives only values that differ from it.
             If _Precision <> value Then
                 _Precision = value
                 _MyNumericBox.Precision = value
@@ -1303,7 +1309,7 @@ Public Class MyCombinedControl1
             If (_ReadOnly <> value) Then
                 ' On entering read-only, the current editor's text is copied into the read-only
                 ' box and the editor is hidden. On leaving, the text is copied back and the
-                ' read-only box is removed from the panel.
+                ' read-only box is hidden.
                 If value Then
                     _MyRDOBox.Visible = True
                     Select Case ControlType
@@ -1324,7 +1330,7 @@ Public Class MyCombinedControl1
                             _MyRDOBox.Text = _MyTextBoxDigits.Text
                         Case MyControlType.CheckBox
                             _MyRDOBox.Multiline = False
-                            _MyRDOBox.Text = _MyTextBox.Text
+                            _MyRDOBox.Text = _MyCheckBox.Text
                         Case MyControlType.NumericBox
                             _MyRDOBox.Multiline = False
                             _MyRDOBox.Text = _MyNumericBox.Text
@@ -1346,11 +1352,11 @@ Public Class MyCombinedControl1
                         Case MyControlType.TextBoxDigits
                             _MyTextBoxDigits.Text = _MyRDOBox.Text
                         Case MyControlType.CheckBox
-                            _MyTextBox.Text = _MyRDOBox.Text
+                            _MyCheckBox.Text = _MyRDOBox.Text
                         Case MyControlType.NumericBox
                             _MyNumericBox.Text = _MyRDOBox.Text
                     End Select
-                    _InnerPanel.Controls.Remove(_MyRDOBox)
+                    _MyRDOBox.Visible = False
                 End If
             End If
             _ReadOnly = value
@@ -1653,12 +1659,12 @@ Public Class MyCombinedControl1
             Else
                 Select Case ControlType
                     Case MyControlType.CheckBox
-                        ' The check text is MaxChars copies of "X" or a space. DBNull counts as
-                        ' unchecked.
-                        Text = StrDup(MaxChars, IIf((Not IsDBNull(value) AndAlso (CBool(value))), "X", " "))
+                        ' The check text is MaxChars copies of "X" or a space, at least one. DBNull
+                        ' counts as unchecked.
+                        Text = StrDup(Math.Max(MaxChars, 1), IIf((Not IsDBNull(value) AndAlso (CBool(value))), "X", " "))
                     Case MyControlType.TransparentCheck
                         _Picture.Visible = (Not IsDBNull(value) AndAlso CBool(value))
-                        Text = StrDup(Me.MaxChars, IIf((Not IsDBNull(value) AndAlso (CBool(value))), "X", " "))
+                        Text = StrDup(Math.Max(Me.MaxChars, 1), IIf((Not IsDBNull(value) AndAlso (CBool(value))), "X", " "))
                     Case Else
                         Me.Text = value.ToString
                 End Select
@@ -1800,11 +1806,12 @@ Public Class MyCombinedControl1
         MyBase.OnEnabledChanged(e)
         If Me.Enabled Then
             ' Inner controls switch their own colours in their OnEnabledChanged; only the outer
-            ' back colour is set here.
-            BackColor = _BackColor
+            ' back colour is set here, past the setter, so _BackColor keeps the enabled colour.
+            MyBase.BackColor = _BackColor
         Else
-            BackColor = _DisabledBackColor
+            MyBase.BackColor = _DisabledBackColor
         End If
+        Arrange()
 
     End Sub
 
@@ -1852,7 +1859,7 @@ Public Class MyCombinedControl1
     ''' <param name="sender">Instance objektu, který vyvolal událost</param>
     ''' <param name="e">Parametry typu System.EventArgs</param>
     Protected Friend Sub MyMumericBox_textChanged(sender As Object, e As System.EventArgs) Handles _MyNumericBox.TextChanged
-        Value = Val(sender.text)
+        Value = Val(sender.text.Replace(g_NumberFormat.NumberDecimalSeparator, "."))
         Me.OnTextChanged(e)
     End Sub
 
@@ -1926,8 +1933,8 @@ Public Class MyCombinedControl1
                 Const MK_LBUTTON As Integer = &H1
                 Const WM_LBUTTONDOWN As Integer = &H201
                 Const WM_LBUTTONUP As Integer = &H202
-                SendMessage(Me.Handle, WM_LBUTTONDOWN, 1, MyPoint)
-                SendMessage(Me.Handle, WM_LBUTTONUP, 0, MyPoint)
+                SendMessage(_MyDateTimePicker.Handle, WM_LBUTTONDOWN, 1, MyPoint)
+                SendMessage(_MyDateTimePicker.Handle, WM_LBUTTONUP, 0, MyPoint)
                 e.SuppressKeyPress = True
                 e.Handled = True
                 SendKeys.Send(Chr(e.KeyCode))

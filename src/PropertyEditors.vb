@@ -115,16 +115,17 @@ End Class
 Public Class MyControlSetup
     Inherits PropertyEditorBase
     ''' <summary>
-    ''' WithEvents so VisibleChanged follows whichever setup control was created for the current
-    ''' edit.
+    ''' The setup control last created. GetEditStyle creates one too, so VisibleChanged is hooked on
+    ''' each, and GetEditedValue takes the control that was shown.
     ''' </summary>
-    Private WithEvents g_Control As ctlGetSetup
+    Private g_Control As ctlGetSetup
 
     Protected Overrides Function GetEditControl(ByVal PropertyName As String, _
                                                 ByVal CurrentValue As Object) As System.Windows.Forms.Control
 
         Dim g_Setup As ctlGet
         g_Control = New ctlGetSetup
+        AddHandler g_Control.VisibleChanged, AddressOf myForm_VisibleChanged
         ' The edited component must be a ctlGet; any other type makes CType throw.
         g_Setup = CType(ControlInstance, ctlGet)
         ' copy the properties to the control
@@ -154,7 +155,7 @@ Public Class MyControlSetup
                                                 ByVal PropertyName As String, _
                                                 ByVal OldValue As Object) As Object
 
-
+        g_Control = CType(EditControl, ctlGetSetup)
         If g_Control Is Nothing Then
             ' I cannot see that it will ever have a 
             ' null g_control, but just in case return
@@ -191,9 +192,9 @@ Public Class MyControlSetup
     ''' The setup control hides itself when finished; closing the drop-down here releases
     ''' DropDownControl in EditValue.
     ''' </summary>
-    Private Sub myForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles g_Control.VisibleChanged
+    Private Sub myForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' has the window closed
-        If Not g_Control.Visible Then
+        If Not CType(sender, Control).Visible Then
             ' yep
             CloseDropDownWindow()
         End If

@@ -505,15 +505,15 @@ Public Class ctlGet
                     If e.KeyChar = _NumberFormat.NumberDecimalSeparator Then
                         If Text.Contains(_NumberFormat.NumberDecimalSeparator) Then
                             If SelectionStart < Me.MaxLength - DecimalDigits Then
-                                SelectionStart = Text.IndexOf(".") + 1
+                                SelectionStart = Text.IndexOf(_NumberFormat.NumberDecimalSeparator) + 1
                                 e.Handled = True
                                 Return
                             End If
                         Else
                             Text = Text.Insert(SelectionStart, _NumberFormat.NumberDecimalSeparator)
-                            If Me.Left - Text.IndexOf(_NumberFormat.NumberDecimalSeparator) > DecimalDigits Then
+                            If Me.TextLength - Text.IndexOf(_NumberFormat.NumberDecimalSeparator) > DecimalDigits Then
                                 Text = Text.Substring(0, SelectionStart + 1 + DecimalDigits)
-                                SelectionStart = Text.IndexOf(".") + 1
+                                SelectionStart = Text.IndexOf(_NumberFormat.NumberDecimalSeparator) + 1
                             End If
                         End If
                     End If
@@ -530,11 +530,10 @@ Public Class ctlGet
                         Return
                     End If
 
-                    ' After the '.', digits overwrite: insert, then cut back to the old length so
-                    ' the decimal count stays fixed; e.g. "12.50" with the caret at 3 and '7'
-                    ' typed gives "12.75". With no '.' in the text, IndexOf is -1 and every
-                    ' position takes this path.
-                    If SelectionStart > Text.IndexOf(".") Then
+                    ' After the separator, digits overwrite: insert, then cut back to the old length
+                    ' so the decimal count stays fixed; e.g. "12.50" with the caret at 3 and '7'
+                    ' typed gives "12.75". A number without a separator takes digits as typed.
+                    If Text.Contains(_NumberFormat.NumberDecimalSeparator) AndAlso SelectionStart > Text.IndexOf(_NumberFormat.NumberDecimalSeparator) Then
                         Text = Text.Insert(SelectionStart, e.KeyChar).Substring(0, Text.Length)
                         SelectionStart += 1
                         e.Handled = True
@@ -586,14 +585,14 @@ Public Class ctlGet
 
                 Case MyControlType.NumericBox
 
-                    ' Backspace removes the character left of the caret and pads a "0" at the end
-                    ' so the length stays; the Text setter then reformats. Right after the '.' it
-                    ' only moves the caret. E.g. "12.75" with the caret at 5 becomes "12.70" with
+                    ' Backspace removes the character left of the caret and, in a number with
+                    ' decimals, pads a "0" at the end so the length stays; the Text setter then
+                    ' reformats. Right after the '.' it only moves the caret. E.g. "12.75" with the caret at 5 becomes "12.70" with
                     ' the caret at 4.
                     If e.KeyCode = Keys.Back Then
                         If SelectionStart > 0 Then
-                            If SelectionStart <> Text.IndexOf(".") + 1 Then
-                                Text = Text.Remove(SelectionStart - 1, 1) & "0"
+                            If SelectionStart <> Text.IndexOf(_NumberFormat.NumberDecimalSeparator) + 1 Then
+                                Text = Text.Remove(SelectionStart - 1, 1) & IIf(DecimalDigits > 0, "0", "")
                             End If
                             ' Suppressed so the native control does not delete a second character.
                             e.Handled = True
@@ -617,7 +616,7 @@ Public Class ctlGet
                                 Beep()
                                 Return
                             Else
-                                If SelectionStart > Text.IndexOf(".") Then
+                                If SelectionStart > Text.IndexOf(_NumberFormat.NumberDecimalSeparator) Then
                                     Text = Text.Remove(SelectionStart, 1) & "0"
                                     e.Handled = True
                                     e.SuppressKeyPress = True
@@ -1112,7 +1111,7 @@ Public Class ctlGet
         End Set
     End Property
 
-    <DefaultValue(10),
+    <DefaultValue(32767),
     Category(" getFieldAttributes"),
         DesignerSerializationVisibility(DesignerSerializationVisibility.Visible),
         Browsable(False),
@@ -1125,7 +1124,7 @@ Public Class ctlGet
             _MyTextBox.MaxLength = Value
         End Set
     End Property
-    <DefaultValue(2),
+    <DefaultValue(0),
     Category(" getFieldAttributes"),
        DesignerSerializationVisibility(DesignerSerializationVisibility.Visible),
         Browsable(False),
@@ -1142,7 +1141,7 @@ Public Class ctlGet
     <Category(" getFieldAttributes"),
         DesignerSerializationVisibility(DesignerSerializationVisibility.Visible),
         Browsable(False),
-        DefaultValue(2),
+        DefaultValue(0),
      Description("Maximální počet řádků pro EditBox")>
     Public Property MaxRows As Integer
         Get
@@ -1413,12 +1412,14 @@ Public Class ctlGet
     Protected Friend Sub _MyTextBox_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles _MyTextBox.KeyPress
         If ControlType = MyControlType.DropDownBox Then
             Dim myFilter As String = _DataView.RowFilter
-            ' Prefix match on the display field, with quotes doubled.
-            _DataView.RowFilter = DropDownDisplayField & " Like '" & Replace(_MyTextBox.PreviewText, "'", "''") & "%'"
+            ' Prefix match on the display field, with the Like wildcards and brackets typed taken
+            ' literally in brackets, and quotes doubled.
+            Dim myPrefix As String = Replace(System.Text.RegularExpressions.Regex.Replace(_MyTextBox.PreviewText, "[\[\]*%]", "[$0]"), "'", "''")
+            _DataView.RowFilter = DropDownDisplayField & " Like '" & myPrefix & "%'"
             ' A typed "c" can begin the Czech letter "ch", so when nothing matches a "ch" prefix
             ' is tried.
             If _DataView.Count = 0 And _MyTextBox.PreviewText.ToLower.EndsWith("c") Then
-                _DataView.RowFilter = DropDownDisplayField & " Like '" & Replace(_MyTextBox.PreviewText, "'", "''") & "h%'"
+                _DataView.RowFilter = DropDownDisplayField & " Like '" & myPrefix & "h%'"
             End If
 
             ' No match: the key is swallowed and the previous filter restored.
@@ -1582,8 +1583,10 @@ Public Class ctlGet
     ''' Fills the label with spaces so the strike-out line drawn through them covers the label.
     ''' </summary>
     Private Sub CalculateLabelText()
-        Dim myGraphics As System.Drawing.Graphics = _MyLabel.CreateGraphics()
-        Dim mySizeOf As Drawing.SizeF = myGraphics.MeasureString("_", _MyLabel.Font)
+        Dim mySizeOf As Drawing.SizeF
+        Using myGraphics As System.Drawing.Graphics = _MyLabel.CreateGraphics()
+            mySizeOf = myGraphics.MeasureString("_", _MyLabel.Font)
+        End Using
         Dim myLength As Integer = _MyLabel.Width / mySizeOf.Width * (_MyLabel.Height / mySizeOf.Height) * 1.7
         TransparentCheckBoxLength = myLength
         _MyLabel.Text = StrDup(TransparentCheckBoxLength, " ")
@@ -1595,7 +1598,7 @@ Public Class ctlGet
     ''' p_Source.Image must be set.
     ''' </summary>
     Public Sub CopyImage(p_Source As PictureBox, p_Left As Integer, p_Top As Integer, p_Width As Integer, p_Height As Integer)
-        Dim myImage As New Bitmap(p_Source.Image)
+        Dim myImage As Image = p_Source.Image
         Dim myRatio As Double = myImage.Width / Me.FormWidth
         Dim bmp As New Bitmap(CInt(p_Width * myRatio), CInt(p_Height * myRatio))
         Using g As Graphics = Graphics.FromImage(bmp)

@@ -22,13 +22,14 @@ Public Class ctlGetSetup
     'Property for the ControlType
     Public Property ControlType As MyControlType
         Get
-            ' Reads the combo rather than _ControlType, so it throws when no item is selected.
-            Return CType([System].Enum.Parse(GetType(MyControlType), CStr(cmbType.SelectedItem)), MyControlType)
+            ' Reads the combo's text rather than _ControlType, so it throws when the text is no type
+            ' name.
+            Return CType([System].Enum.Parse(GetType(MyControlType), cmbType.Text), MyControlType)
         End Get
         Set(ByVal value As MyControlType)
             ' _ControlType is what EnableControls checks, so it is stored here before refreshing.
             _ControlType = value
-            cmbType.SelectedText = [System].Enum.GetName(GetType(MyControlType), value)
+            cmbType.Text = [System].Enum.GetName(GetType(MyControlType), value)
             EnableControls()
         End Set
     End Property
@@ -143,10 +144,10 @@ Public Class ctlGetSetup
     'Property for the TextAlignment
     Public Property TextAlignment As HorizontalAlignment
         Get
-            Return CType([System].Enum.Parse(GetType(HorizontalAlignment), cmbAlignment.SelectedText), HorizontalAlignment)
+            Return CType([System].Enum.Parse(GetType(HorizontalAlignment), cmbAlignment.Text), HorizontalAlignment)
         End Get
         Set(ByVal value As HorizontalAlignment)
-            cmbAlignment.SelectedText = [System].Enum.GetName(GetType(HorizontalAlignment), value)
+            cmbAlignment.Text = [System].Enum.GetName(GetType(HorizontalAlignment), value)
         End Set
     End Property
     'Checks the value changed in the MaxChars
@@ -182,8 +183,8 @@ Public Class ctlGetSetup
     End Sub
     'Adds EnumNames to the cmbType and the cmbAlignment
     Private Sub ctlGetSetup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Both combos are filled with enum names only on Load, and the getters parse those names
-        ' back.
+        ' Both combos are filled with enum names only on Load, and the getters parse the combos'
+        ' text back.
         cmbType.Items.AddRange([System].Enum.GetNames(GetType(MyControlType)))
         cmbAlignment.Items.AddRange([System].Enum.GetNames(GetType(HorizontalAlignment)))
     End Sub

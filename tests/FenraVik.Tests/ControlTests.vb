@@ -30,21 +30,43 @@ Public Class ControlTests
         Public Sub OnComponentChanged() Implements ITypeDescriptorContext.OnComponentChanged
         End Sub
         Public Sub DropDownControl(ByVal p_Control As Control) Implements IWindowsFormsEditorService.DropDownControl
-            ' Like a PropertyGrid's drop-down, the host stays alive after it closes.
+            ' Like a PropertyGrid's drop-down, it stays until the editor closes it, and the host
+            ' stays alive after that.
             Dim l_DropDown As New Form
             l_DropDown.Controls.Add(p_Control)
             l_DropDown.Show()
             Ui.Pump(100)
+            g_Closed = False
             g_User(CType(p_Control, ctlGetSetup))
-            Ui.PumpUntil(Function() Not p_Control.Visible)
+            Ui.PumpUntil(Function() g_Closed, 5)
             l_DropDown.Hide()
         End Sub
+        Private g_Closed As Boolean
         Public Sub CloseDropDown() Implements IWindowsFormsEditorService.CloseDropDown
+            g_Closed = True
         End Sub
         Public Function ShowDialog(ByVal p_Dialog As Form) As DialogResult Implements IWindowsFormsEditorService.ShowDialog
             Return p_Dialog.ShowDialog()
         End Function
     End Class
+
+    ''' <summary>Types the keys into the box as the window system delivers them, as WM_CHAR messages.</summary>
+    Private Shared Sub Keys(ByVal p_Box As Control, ByVal p_Keys As String)
+        For Each l_Key As Char In p_Keys
+            Ui.Invoke(p_Box, "WndProc", Message.Create(p_Box.Handle, &H102, New IntPtr(AscW(l_Key)), IntPtr.Zero))
+        Next
+    End Sub
+
+    ''' <summary>Runs the action with the thread's culture set to Czech, as on a Czech Windows.</summary>
+    Private Shared Sub InCzech(ByVal p_Action As Action)
+        Dim l_Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")
+        Try
+            p_Action()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = l_Culture
+        End Try
+    End Sub
 
     <Fact>
     Public Sub PropertyEditorSetsTypeColoursAndFontOnOkOnly()
@@ -84,15 +106,139 @@ Public Class ControlTests
             l_Form.Controls.Add(l_Check)
             l_Form.Show()
             Ui.Pump(200)
-            ' The keys reach the text box as the window system delivers them, as WM_CHAR messages.
-            For Each l_Key As Char In "abc"
-                Ui.Invoke(l_Text._MyTextBox, "WndProc", Message.Create(l_Text._MyTextBox.Handle, &H102, New IntPtr(AscW(l_Key)), IntPtr.Zero))
-            Next
+            Keys(l_Text._MyTextBox, "abc")
             Assert.Equal("abc", l_Text.Text)
             Assert.True(l_Text.Visible)
             l_Check.MaxChars = 1
             l_Check.Checked = True
             Assert.StartsWith("X", l_Check.Text)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub PropertyEditorKeepsTypeAndAlignmentAndItsDropDownWhenTheGridAsksForTheStyleAgain()
+        Dim l_Field As New ctlGet With {.ControlType = ctlGet.MyControlType.NumericBox, .TextAlign = HorizontalAlignment.Center}
+        Dim l_Editor As New MyControlSetup
+        Dim l_Grid As Grid = Nothing
+        l_Grid = New Grid(l_Field, Sub(s)
+                                       ' A property grid asks for the edit style again while it repaints.
+                                       Assert.Equal(Drawing.Design.UITypeEditorEditStyle.DropDown, l_Editor.GetEditStyle(l_Grid))
+                                       s.MaxChars = 9
+                                       s.MyFont = New Font("Courier New", 14)
+                                       s.btnOK.PerformClick()
+                                   End Sub)
+        Assert.Equal(ctlGet.MyControlType.NumericBox, l_Editor.EditValue(l_Grid, l_Grid, l_Field.ControlType))
+        Assert.Equal(9, l_Field.MaxChars)
+        Assert.Equal(14, l_Field.Font.Size)
+        Assert.Equal(HorizontalAlignment.Center, l_Field.TextAlign)
+    End Sub
+
+    <Fact>
+    Public Sub CombinedControlComesBackFromDisabledAndReadOnlyAsItWas()
+        Using l_Form As New Form, l_Text As New MyCombinedControl1, l_Check As New MyCombinedControl1
+            l_Check.ControlType = ctlGet.MyControlType.CheckBox
+            l_Check.Top = 40
+            l_Form.Controls.Add(l_Text)
+            l_Form.Controls.Add(l_Check)
+            l_Form.Show()
+            Ui.Pump(200)
+            l_Text.BackColor = Color.Yellow
+            l_Text.Enabled = False
+            l_Text.Enabled = True
+            Assert.Equal(Color.Yellow.ToArgb, l_Text.BackColor.ToArgb)
+
+            l_Text.Text = "abc"
+            l_Text.ReadOnly = True
+            l_Text.ReadOnly = False
+            l_Text.ReadOnly = True
+            Assert.True(l_Text._InnerPanel.Controls.Contains(l_Text._MyRDOBox) AndAlso l_Text._MyRDOBox.Visible)
+            Assert.Equal("abc", l_Text._MyRDOBox.Text)
+
+            l_Check.Checked = True
+            l_Check.ReadOnly = True
+            Assert.Equal("X", l_Check._MyRDOBox.Text)
+            l_Check.ReadOnly = False
+            Assert.True(l_Check.Checked)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CombinedControlKeepsTypedDecimalsAndItsChecks()
+        InCzech(Sub()
+                    Using l_Form As New Form, l_Number As New MyCombinedControl1, l_Check As New MyCombinedControl1
+                        l_Number.ControlType = ctlGet.MyControlType.NumericBox
+                        l_Check.ControlType = ctlGet.MyControlType.CheckBox
+                        l_Check.Top = 40
+                        l_Form.Controls.Add(l_Number)
+                        l_Form.Controls.Add(l_Check)
+                        l_Form.Show()
+                        Ui.Pump(200)
+                        l_Number.Text = "12,5"
+                        Assert.Equal("12,50", l_Number.Text)
+                        ' A check box of the default length, and one of three characters.
+                        l_Check.Checked = True
+                        Assert.True(l_Check.Checked)
+                        l_Check.MaxChars = 3
+                        l_Check.Checked = False
+                        l_Check.Checked = True
+                        Assert.True(l_Check.Checked)
+                        Assert.Equal("XXX", l_Check.Text)
+                    End Using
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NumberFieldsTakeDigitsAndTheCulturesDecimalSeparator()
+        InCzech(Sub()
+                    Using l_Form As New Form, l_Whole As New ctlGet, l_Decimal As New ctlGet
+                        l_Whole.ControlType = ctlGet.MyControlType.NumericBox
+                        l_Whole.MaxChars = 8
+                        l_Decimal.ControlType = ctlGet.MyControlType.NumericBox
+                        l_Decimal.MaxChars = 12
+                        l_Decimal.DecimalDigits = 2
+                        l_Decimal.Top = 40
+                        l_Form.Controls.Add(l_Whole)
+                        l_Form.Controls.Add(l_Decimal)
+                        l_Form.Show()
+                        Ui.Pump(200)
+                        l_Whole._MyTextBox.SelectAll()
+                        Keys(l_Whole._MyTextBox, "123")
+                        Assert.Equal("123", l_Whole.Text)
+                        Ui.Invoke(l_Whole._MyTextBox, "WndProc", Message.Create(l_Whole._MyTextBox.Handle, &H100, New IntPtr(Windows.Forms.Keys.Back), IntPtr.Zero))
+                        Assert.Equal("12", l_Whole.Text)
+                        l_Decimal._MyTextBox.SelectAll()
+                        Keys(l_Decimal._MyTextBox, "12,5")
+                        Assert.Equal("12,50", l_Decimal.Text)
+                        ' The separator typed again moves the caret behind it.
+                        l_Decimal._MyTextBox.SelectionStart = 1
+                        Keys(l_Decimal._MyTextBox, ",7")
+                        Assert.Equal("12,75", l_Decimal.Text)
+                    End Using
+                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AListTakesWildcardsAndBracketsAsPlainLetters()
+        Samples.Prepare()
+        Using l_Ui As New Ui, l_Form = OpenForm("Formulář", "DEMO.xml")
+            Dim l_List As ctlGet = Field(l_Form, "1", "LIST2")
+            l_List._MyTextBox.SelectAll()
+            Keys(l_List._MyTextBox, "*%[")
+            Assert.Equal("PRG", l_List.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheDesignerWritesTheFieldLimitsItSets()
+        Dim l_Field As New ctlGet
+        For Each l_Property In {"MaxChars", "DecimalDigits", "MaxRows"}
+            Assert.False(TypeDescriptor.GetProperties(l_Field)(l_Property).ShouldSerializeValue(l_Field))
+        Next
+        l_Field.MaxChars = 10
+        l_Field.DecimalDigits = 2
+        l_Field.MaxRows = 2
+        For Each l_Property In {"MaxChars", "DecimalDigits", "MaxRows"}
+            Assert.True(TypeDescriptor.GetProperties(l_Field)(l_Property).ShouldSerializeValue(l_Field), l_Property)
+        Next
     End Sub
 End Class
