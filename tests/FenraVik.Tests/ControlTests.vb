@@ -97,15 +97,20 @@ Public Class ControlTests
         Assert.Equal(12, l_Field.MaxChars)
     End Sub
 
+    ''' <summary>Shows a form with a combined control of the type and, below it, a check box one.</summary>
+    Private Shared Function CombinedForm(ByVal p_Type As ctlGet.MyControlType) As Form
+        Dim l_Form As New Form
+        l_Form.Controls.Add(New MyCombinedControl1 With {.ControlType = p_Type})
+        l_Form.Controls.Add(New MyCombinedControl1 With {.ControlType = ctlGet.MyControlType.CheckBox, .Top = 40})
+        l_Form.Show()
+        Ui.Pump(200)
+        Return l_Form
+    End Function
+
     <Fact>
     Public Sub CombinedControlShowsAndTakesInputOnAForm()
-        Using l_Form As New Form, l_Text As New MyCombinedControl1, l_Check As New MyCombinedControl1
-            l_Check.ControlType = ctlGet.MyControlType.CheckBox
-            l_Check.Top = 40
-            l_Form.Controls.Add(l_Text)
-            l_Form.Controls.Add(l_Check)
-            l_Form.Show()
-            Ui.Pump(200)
+        Using l_Form = CombinedForm(ctlGet.MyControlType.TextBox)
+            Dim l_Text = CType(l_Form.Controls(0), MyCombinedControl1), l_Check = CType(l_Form.Controls(1), MyCombinedControl1)
             Keys(l_Text._MyTextBox, "abc")
             Assert.Equal("abc", l_Text.Text)
             Assert.True(l_Text.Visible)
@@ -135,13 +140,8 @@ Public Class ControlTests
 
     <Fact>
     Public Sub CombinedControlComesBackFromDisabledAndReadOnlyAsItWas()
-        Using l_Form As New Form, l_Text As New MyCombinedControl1, l_Check As New MyCombinedControl1
-            l_Check.ControlType = ctlGet.MyControlType.CheckBox
-            l_Check.Top = 40
-            l_Form.Controls.Add(l_Text)
-            l_Form.Controls.Add(l_Check)
-            l_Form.Show()
-            Ui.Pump(200)
+        Using l_Form = CombinedForm(ctlGet.MyControlType.TextBox)
+            Dim l_Text = CType(l_Form.Controls(0), MyCombinedControl1), l_Check = CType(l_Form.Controls(1), MyCombinedControl1)
             l_Text.BackColor = Color.Yellow
             l_Text.Enabled = False
             l_Text.Enabled = True
@@ -165,14 +165,8 @@ Public Class ControlTests
     <Fact>
     Public Sub CombinedControlKeepsTypedDecimalsAndItsChecks()
         InCzech(Sub()
-                    Using l_Form As New Form, l_Number As New MyCombinedControl1, l_Check As New MyCombinedControl1
-                        l_Number.ControlType = ctlGet.MyControlType.NumericBox
-                        l_Check.ControlType = ctlGet.MyControlType.CheckBox
-                        l_Check.Top = 40
-                        l_Form.Controls.Add(l_Number)
-                        l_Form.Controls.Add(l_Check)
-                        l_Form.Show()
-                        Ui.Pump(200)
+                    Using l_Form = CombinedForm(ctlGet.MyControlType.NumericBox)
+                        Dim l_Number = CType(l_Form.Controls(0), MyCombinedControl1), l_Check = CType(l_Form.Controls(1), MyCombinedControl1)
                         l_Number.Text = "12,5"
                         Assert.Equal("12,50", l_Number.Text)
                         ' A check box of the default length, and one of three characters.
