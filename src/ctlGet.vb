@@ -587,8 +587,8 @@ Public Class ctlGet
 
                     ' Backspace removes the character left of the caret and, in a number with
                     ' decimals, pads a "0" at the end so the length stays; the Text setter then
-                    ' reformats. Right after the '.' it only moves the caret. E.g. "12.75" with the caret at 5 becomes "12.70" with
-                    ' the caret at 4.
+                    ' reformats. Right after the '.' it only moves the caret. E.g. "12.75" with the
+                    ' caret at 5 becomes "12.70" with the caret at 4.
                     If e.KeyCode = Keys.Back Then
                         If SelectionStart > 0 Then
                             If SelectionStart <> Text.IndexOf(_NumberFormat.NumberDecimalSeparator) + 1 Then
