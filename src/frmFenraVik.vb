@@ -132,7 +132,7 @@ Partial Public Class frmFenraVik
             g_Original.Load(HomeDir & "\" & Value)
 
             l_FileSource = _MainData.SelectSingleNode("Formular").Attributes("Type").Value
-            ' Pøenositelná verze
+            ' Přenositelná verze
             Try
                 ' The assembly is <AppPath>\<Type>.dll. A load error is only shown; the steps
                 ' below still run.
@@ -148,7 +148,7 @@ Partial Public Class frmFenraVik
             _MainXML = New XmlDocument
             _MainXML.LoadXml(g_Resources.GetString("main"))
 
-            ' Zjisti formátu formuláøe 
+            ' Zjisti formátu formuláře 
             FormWidth = (_MainXML.SelectSingleNode("Formular").Attributes("PageWidth").Value * 10)
             FormHeight = (_MainXML.SelectSingleNode("Formular").Attributes("PageHeight").Value * 10)
 
@@ -396,7 +396,7 @@ Partial Public Class frmFenraVik
     End Sub
 #End Region
 
-#Region " Új þposob kreslení "
+#Region " Nový způsob kreslení "
     ''' <summary>
     ''' Adds or removes the three edit-mode mouse handlers on every control below p_Main, depth
     ''' first. Calls must alternate, since adding twice makes each handler fire twice;
@@ -520,7 +520,7 @@ Partial Public Class frmFenraVik
     End Sub
 #End Region
 
-#Region " Parametry pøedané programu "
+#Region " Parametry předané programu "
     ''' <summary>
     ''' Decides the run mode from the arguments. One argument names a data file whose Type attribute
     ''' selects a form assembly. Two or more are an optional "/Edit", the form title, then layout or
@@ -532,10 +532,10 @@ Partial Public Class frmFenraVik
             Return RunAction.Cancel
 
         ElseIf Me.CmdLines.Length > 1 Then
-            ' Mam více formuláøû k tisku a nebo editaci ?
+            ' Mam více formulářů k tisku a nebo editaci ?
             Dim l_EditMode As Boolean
 
-            ' Typ spuštìní
+            ' Typ spuštění
             l_EditMode = False
 
             If Me.CmdLines(0) = "/Edit" Then
@@ -551,7 +551,7 @@ Partial Public Class frmFenraVik
                 Me.MainMenuStrip.Items.RemoveByKey("mnuEdit")
             End If
 
-            ' Adresáø kde hledat vstupní soubory
+            ' Adresář kde hledat vstupní soubory
             Me.Folder = System.IO.Path.GetFileNameWithoutExtension(Me.CmdLines(1))
             ' GetDirectoryName(CommonAppDataPath) & "\forms" and CommonAppDataPath & "\..\forms",
             ' used elsewhere, name the same folder.
@@ -564,12 +564,12 @@ Partial Public Class frmFenraVik
                 End If
             End If
 
-            ' Není xml pøekonvertuj
+            ' Není xml překonvertuj
             If System.IO.Path.GetExtension(Me.CmdLines(1)).ToUpper <> ".XML" AndAlso Not System.IO.File.Exists(System.IO.Path.GetDirectoryName(Application.CommonAppDataPath) & "\forms\" & Me.Folder & "\" & Me.Folder & ".XML") Then
                 Call Me.ConvertPdtToXml()
 
             Else
-                ' Naèti vzorový formulaø do _MainXML
+                ' Načti vzorový formulař do _MainXML
                 _MainXML = New XmlDocument
                 _MainXML.XmlResolver = Nothing
 
@@ -579,16 +579,16 @@ Partial Public Class frmFenraVik
                     _MainXML.Load(System.IO.Path.GetDirectoryName(Application.CommonAppDataPath) & "\forms\" & Me.Folder & "\" & Me.CmdLines(1))
                 End If
 
-                ' Zjisti formátu formuláøe
+                ' Zjisti formátu formuláře
                 FormWidth = CInt(_MainXML.SelectSingleNode("Formular").Attributes("PageWidth").Value * 10)
                 FormHeight = CInt(_MainXML.SelectSingleNode("Formular").Attributes("PageHeight").Value * 10)
             End If
 
-            ' Pøevod z PDU do XML
+            ' Převod z PDU do XML
             If System.IO.Path.GetExtension(Me.CmdLines(1)).ToUpper <> ".XML" OrElse Not System.IO.File.Exists(Me.HomeDir & "\" & Me.CmdLines(1)) Then
                 Call Me.ConvertPdu(l_EditMode)
 
-                ' Zjisti formátu formuláøe 
+                ' Zjisti formátu formuláře 
                 FormWidth = CInt(_MainXML.SelectSingleNode("Formular").Attributes("PageWidth").Value * 10)
                 FormHeight = CInt(_MainXML.SelectSingleNode("Formular").Attributes("PageHeight").Value * 10)
             Else
@@ -619,7 +619,7 @@ Partial Public Class frmFenraVik
     End Function
 #End Region
 
-#Region " Nahraje subdirektáø do FTP (spouští se v diskuznim fóru !) "
+#Region " Nahraje subdirektář do FTP (spouští se v diskuznim fóru !) "
     ''' <summary>
     ''' Uploads one file into p_SubDir on the FTP server; server errors surface as exceptions from
     ''' GetResponse.
@@ -669,7 +669,7 @@ Partial Public Class frmFenraVik
     End Sub
 #End Region
 
-#Region " Pøekonvertuje PDU na XML "
+#Region " Překonvertuje PDU na XML "
     Private Sub ConvertPdu(ByVal p_Edit As Boolean)
 
         Dim l_Xml As New XmlDocument()
@@ -697,14 +697,14 @@ Partial Public Class frmFenraVik
             Dim l_msg As String
             Dim l_PageName As String
 
-            ' Vloz Super Hlavièku
+            ' Vloz Super Hlavičku
             If l_Fist Then
                 AddNode(l_Xml, "", "Formular", New String(0, 1) {{"Typ", Me.CmdLines(0)}})
                 l_Fist = False
             End If
 
             ' ****************************************
-            ' Naèti a parsuj data z PDU
+            ' Načti a parsuj data z PDU
             ' ****************************************
 
             If System.IO.Path.GetExtension(Me.CmdLines(1)).ToUpper = ".XML" Then
@@ -723,7 +723,7 @@ Partial Public Class frmFenraVik
 
                 l_pole = System.IO.File.ReadAllLines(Me.HomeDir() & "\" & l_PageName & ".pdu", System.Text.Encoding.GetEncoding(1250))
 
-                ' Vloz hlavièku záznamu
+                ' Vloz hlavičku záznamu
                 AddNode(l_Xml, "Formular", "Pages",
                         New String(1, 1) {{"Id", _MainXML.SelectNodes("/Formular/Pages")(l_i - 1).Attributes("Id").Value},
                                           {"FileName", Me.HomeDir() & "\" & l_PageName & ".pdu"}})
@@ -750,7 +750,7 @@ Partial Public Class frmFenraVik
 
             Else
 
-                ' Vloz hlavièku záznamu
+                ' Vloz hlavičku záznamu
                 l_Root1 = AddNode(l_Xml, "Formular", "Pages",
                         New String(1, 1) {{"Id", _MainXML.SelectNodes("/Formular/Pages")(l_i - 1).Attributes("Id").Value},
                                           {"FileName", System.Windows.Forms.Application.StartupPath & "\" & l_PageName & ".pdu"}})
@@ -832,7 +832,7 @@ Partial Public Class frmFenraVik
     End Sub
 #End Region
 
-#Region " Pøekonvertuje PDT na XML "
+#Region " Překonvertuje PDT na XML "
     Private Sub ConvertPdtToXml()
 
         Dim l_Pole() As String
@@ -852,7 +852,7 @@ Partial Public Class frmFenraVik
             Dim l_FileBlank As String
 
             ' ****************************************
-            ' Naèti a parsuj data z PDT
+            ' Načti a parsuj data z PDT
             ' ****************************************
 
             l_Pole = System.IO.File.ReadAllLines(System.Windows.Forms.Application.CommonAppDataPath & "\..\forms\" & Me.Folder & "\" & Me.CmdLines(l_i))
@@ -865,13 +865,13 @@ Partial Public Class frmFenraVik
                 l_FileBlank = "_" & l_FileImage
             End If
 
-            ' Vloz Super Hlavièku
+            ' Vloz Super Hlavičku
             If l_Fist Then
                 AddNode(l_Xml, "", "Formular", New String(2, 1) {{"Title", Me.CmdLines(0)}, {"PageHeight", Int(l_Adress(4)).ToString}, {"PageWidth", Int(l_Adress(3)).ToString}})
                 l_Fist = False
             End If
 
-            ' Vloz hlavièku záznamu
+            ' Vloz hlavičku záznamu
             AddNode(l_Xml, "Formular", "Pages",
                     New String(3, 1) {{"Id", l_i.ToString},
                                         {"Title", "Strana " & l_i.ToString},
@@ -1213,7 +1213,7 @@ Partial Public Class frmFenraVik
 
         Me.Text = _MainXML.SelectSingleNode("Formular").Attributes("Title").Value
 
-        ' Nemam zadnou stranu ? Musi jit do menu pøidat jedno ÚPLNÌ nové pole
+        ' Nemam zadnou stranu ? Musi jit do menu přidat jedno ÚPLNĚ nové pole
         If (g_RunMode = RunAction.Edit) AndAlso (_MainXML.SelectNodes("Formular/Pages").Count = 0) Then
             Dim l_Page As New frmChangePageParams()
         End If
@@ -1972,7 +1972,7 @@ Partial Public Class frmFenraVik
 
 
     Private Sub itmStrana_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        ' Naèti zadanou stranu
+        ' Načti zadanou stranu
         Me.TabControl.SelectedTab = Me.TabControl.TabPages("Strana" + sender.tag)
     End Sub
 
@@ -2044,7 +2044,7 @@ Partial Public Class frmFenraVik
 
 #End Region
 
-#Region " Opravy pøínusm/zatížka "
+#Region " Opravy formuláře "
     ''' <summary>
     ''' Checked records whether the edit handlers are attached.
     ''' </summary>
@@ -2061,7 +2061,7 @@ Partial Public Class frmFenraVik
     End Sub
 #End Region
 
-#Region " Uloz pøivinus/záøezu "
+#Region " Uloz formulář "
 
     ''' <summary>
     ''' Same path FormClosing saves the layout to.
