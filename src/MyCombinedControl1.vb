@@ -1930,10 +1930,7 @@ Public Class MyCombinedControl1
                 ' SendKeys, so the first digit typed lands in the now visible date.
                 Empty = False
                 Dim MyPoint As Integer = &H60006
-                Const MK_LBUTTON As Integer = &H1
-                Const WM_LBUTTONDOWN As Integer = &H201
-                Const WM_LBUTTONUP As Integer = &H202
-                SendMessage(_MyDateTimePicker.Handle, WM_LBUTTONDOWN, 1, MyPoint)
+                SendMessage(_MyDateTimePicker.Handle, WM_LBUTTONDOWN, MK_LBUTTON, MyPoint)
                 SendMessage(_MyDateTimePicker.Handle, WM_LBUTTONUP, 0, MyPoint)
                 e.SuppressKeyPress = True
                 e.Handled = True
@@ -1975,7 +1972,6 @@ Public Class MyCombinedControl1
         If Not g_Initiatet Then Exit Sub
         g_Arranged = False
         Dim MyHeight As Int32
-        Dim MyDownHeight As Int32
 
         ' SizeFromFont makes the outer height follow the inner control. The other mode keeps the
         ' outer size and fits the font to it.
@@ -2142,7 +2138,7 @@ Public Class MyCombinedControl1
                     ' MyGrey is the mean of R, G and B, and MyABS is the sum of squared distances
                     ' from that mean, which is 0 for pure grey. Example: (201,101,101) gives grey
                     ' 134 and 67² + 33² + 33² = 6667.
-                    MyABS = CInt((System.Math.Pow(CType(CType(MyColor.R, Short) - MyGrey, Double), 2) + System.Math.Pow(CType(CType(MyColor.G, Short) - MyGrey, Double), 2) + System.Math.Pow(CType(CType(MyColor.B, Short) - MyGrey, Double), 2)))
+                    MyABS = CInt(System.Math.Pow(MyColor.R - MyGrey, 2) + System.Math.Pow(MyColor.G - MyGrey, 2) + System.Math.Pow(MyColor.B - MyGrey, 2))
                     ' Coloured pixels are averaged with the stored back colour. Example:
                     ' (201,101,101) on white becomes (228,178,178).
                     If MyABS > 300 Then

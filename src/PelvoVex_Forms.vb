@@ -177,7 +177,7 @@ Public Class PelvoVex_Forms
                     Using WC As New System.Net.WebClient()
                         WC.Headers.Add("Content-Type", "multipart/form-data")
                         Try
-                            Dim RHS As String = WC.UploadString("http://www.formsvendor.example/vb_prg.php?" & _STring, "POST", "")
+                            WC.UploadString("http://www.formsvendor.example/vb_prg.php?" & _STring, "POST", "")
                         Catch ex As System.Net.WebException
                         End Try
                     End Using
@@ -326,7 +326,6 @@ Public Class PelvoVex_Forms
                     End If
                 Next
             Catch ex As Exception
-                Dim l_Error As Integer = 1
             End Try
             l_Form = New FileInfo(Path.GetDirectoryName(Application.CommonAppDataPath) + "\forms\" + g_Folder + "\" + p_FileName)
         ElseIf l_Move = DownloadAction.StahnoutZIP Then
@@ -343,7 +342,6 @@ Public Class PelvoVex_Forms
                     My.Computer.FileSystem.RenameFile(_FileList(i), Path.GetFileNameWithoutExtension(_FileList(i)) + ".XML")
                 Next
             Catch ex As Exception
-                Dim l_Error As Integer = 1
             End Try
             l_Form = New FileInfo(Path.GetDirectoryName(Application.CommonAppDataPath) + "\forms\" + g_Folder + "\" + g_Folder + ".ZIP")
         ElseIf l_Move = DownloadAction.StahnoutDisk Then

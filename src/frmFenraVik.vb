@@ -786,7 +786,7 @@ Partial Public Class frmFenraVik
                     End If
 
                     l_SubItem = Me.AddNode(l_Root1, "Field",
-                                New String(0, 1) {{"Id", CStr(l_Item.Attributes("Id").Value)}})
+                                New String(0, 1) {{"Id", l_Item.Attributes("Id").Value}})
 
                     l_msg = l_Item.Attributes("Type").Value
                     Select Case l_msg
@@ -1580,8 +1580,8 @@ Partial Public Class frmFenraVik
                     If l_SubNodes.Attributes("Type").Value = "Calculate" Then
 
                         l_Expr = l_SubNodes.Attributes("Expresion").Value
-                        l_Result = l_Evaluator.EvaluateExpression(l_Expr).ToString("N", CType(CType(Panel1.Controls("TabControl").Controls("Strana" & l_Nodes.Attributes("Id").Value).Controls("txt" & l_SubNodes.Attributes("Id").Value), ctlGet).NumberFormat, IFormatProvider))
-                        Panel1.Controls("TabControl").Controls("Strana" & l_Nodes.Attributes("Id").Value).Controls("txt" & l_SubNodes.Attributes("Id").Value).Text = l_Evaluator.EvaluateExpression(l_Expr).ToString("N", CType(CType(Panel1.Controls("TabControl").Controls("Strana" & l_Nodes.Attributes("Id").Value).Controls("txt" & l_SubNodes.Attributes("Id").Value), ctlGet).NumberFormat, IFormatProvider))
+                        l_Result = l_Evaluator.EvaluateExpression(l_Expr).ToString("N", CType(Panel1.Controls("TabControl").Controls("Strana" & l_Nodes.Attributes("Id").Value).Controls("txt" & l_SubNodes.Attributes("Id").Value), ctlGet).NumberFormat)
+                        Panel1.Controls("TabControl").Controls("Strana" & l_Nodes.Attributes("Id").Value).Controls("txt" & l_SubNodes.Attributes("Id").Value).Text = l_Evaluator.EvaluateExpression(l_Expr).ToString("N", CType(Panel1.Controls("TabControl").Controls("Strana" & l_Nodes.Attributes("Id").Value).Controls("txt" & l_SubNodes.Attributes("Id").Value), ctlGet).NumberFormat)
                         l_Evaluator.AddVariables("txt" & l_SubNodes.Attributes("Id").Value, l_Evaluator.EvaluateExpression(l_Expr))
                     ElseIf l_SubNodes.Attributes("Type").Value = "Copy" AndAlso l_SubNodes.Attributes("Expresion") IsNot Nothing Then
                         ' Copy errors, such as a missing source control, are ignored and leave the
@@ -1816,16 +1816,16 @@ Partial Public Class frmFenraVik
                 Dim l_SecId As XmlNode
                 Dim l_Radek As Integer
                 For Each l_data In _MainData.SelectNodes("Formular/Pages")
-                    l_nazev = CType(l_data, XmlNode).Attributes("FileName").Value
+                    l_nazev = l_data.Attributes("FileName").Value
                     ' Each value goes to the line its field's SecId "Form_<line>" names, as
                     ' ConvertPdu reads it; a field without a SecId has no line.
                     l_Array = New String() {}
-                    For l_j As Integer = 0 To CType(l_data, XmlNode).ChildNodes.Count - 1
+                    For l_j As Integer = 0 To l_data.ChildNodes.Count - 1
                         l_SecId = _MainXML.SelectSingleNode("/Formular/Pages[@Id='" & l_data.Attributes("Id").Value & "']//*[@Id='" & l_data.ChildNodes(l_j).Attributes("Id").Value & "']/@SecId")
                         If l_SecId Is Nothing Then Continue For
                         l_Radek = CInt(l_SecId.Value.Substring(5)) - 1
                         If l_Radek >= l_Array.Length Then ReDim Preserve l_Array(l_Radek)
-                        l_Array(l_Radek) = CType(l_data, XmlNode).ChildNodes(l_j).InnerText.Trim.Replace(vbCrLf, "|")
+                        l_Array(l_Radek) = l_data.ChildNodes(l_j).InnerText.Trim.Replace(vbCrLf, "|")
                     Next
 
                     System.IO.File.WriteAllLines(l_nazev, l_Array, System.Text.Encoding.GetEncoding(1250))
