@@ -2102,7 +2102,6 @@ Public Class MyCombinedControl1
             Dim MyWidth As Integer
             Dim MyHeight As Integer
             Dim MyNewBitmap As Bitmap
-            Dim MyPodkladBitmap As Bitmap
             Dim MyN As Double
             Dim MyX As Integer
             Dim MyY As Integer
@@ -2117,7 +2116,6 @@ Public Class MyCombinedControl1
             MyWidth = CInt(DirectCast(Me.Tag, System.Xml.XmlElement).Attributes("Width").Value)
             MyHeight = CInt(DirectCast(Me.Tag, System.Xml.XmlElement).Attributes("Height").Value)
             MyNewBitmap = New Bitmap(MyWidth, MyHeight)
-            MyPodkladBitmap = New Bitmap(CType(Me.Parent.Controls("imgPodklad"), PictureBox).Image)
             ' Tag coordinates are scaled by the background image width divided by 2100. Example:
             ' an image 4200 wide gives MyN 2, so Left 100 reads source pixels from 200.
             MyN = CType(Me.Parent.Controls("imgPodklad"), System.Windows.Forms.PictureBox).Image.Width / 2100
@@ -2266,12 +2264,10 @@ Public Class MyCombinedControl1
 
     '' Refreshes SetupCiselnik.  Odkomentovane casti by asi nemel zadavat programator
     Public Sub SetupCiselnik(ByRef p_Source As DataSet, ByVal p_Manager As Object)
-        Dim MyText As Object
         Dim MyWidth As Int32
         Dim MyString As Object
 
         'kvuli ulozeni selectedindex a zmene firmy to nejprve odstranit
-        MyText = Me.Text
         ' The combo is unbound before the refill, so it does not react to the table being
         ' refilled.
         _MyDropDownBox.DataSource = Nothing

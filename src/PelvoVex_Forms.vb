@@ -195,9 +195,8 @@ Public Class PelvoVex_Forms
 
     Private Sub PelvoVex_Forms_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         If File.Exists(CESTY.AppPath & "\PelvoVexInstall.exe") AndAlso File.Exists(CESTY.AppPath & "Install.XML") Then
-            Dim l_Process As Process
             Dim _process = Process.GetCurrentProcess()
-            l_Process = Process.Start(CESTY.AppPath & "\PelvoVexInstall.exe", _process.MainModule.FileName & ",Install.XML," & Command())
+            Process.Start(CESTY.AppPath & "\PelvoVexInstall.exe", _process.MainModule.FileName & ",Install.XML," & Command())
         End If
     End Sub
 

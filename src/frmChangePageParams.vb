@@ -95,12 +95,11 @@ Public Class frmChangePageParams
 
     Private Sub GetImageFromScanner()
         Dim sDialog As New WIA.CommonDialog
-        Dim sSource As WIA.Device
         Dim simg As WIA.ImageFile
         Dim l_Output As String
 
         Try
-            sSource = sDialog.ShowSelectDevice(WIA.WiaDeviceType.ScannerDeviceType)
+            sDialog.ShowSelectDevice(WIA.WiaDeviceType.ScannerDeviceType)
         Catch ex As Exception
             MessageBox.Show("Žádné zařízení pro skenování není připojen", Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub

@@ -249,7 +249,6 @@ Partial Public Class frmFenraVik
     ''' </summary>
     Public Sub GeneratePDFiText(Optional ByVal p_OutFile As String = "", Optional ByVal p_Page As String = "")
         Dim l_First As Boolean = True
-        Dim l_Frame As Integer = 1
         Dim l_Nodes As XmlNode
         Dim l_SubNodes As XmlNode
 
@@ -321,7 +320,6 @@ Partial Public Class frmFenraVik
     ''' </summary>
     Private Sub GeneratePDFFieldiText(ByVal p_Nodes As XmlNode, ByVal p_Control As Object)
         Dim l_K As Integer
-        Dim l_Avail As Boolean
         Dim l_area As Rectangle
         Dim l_spacing As Integer
         Dim l_Value As String
@@ -335,7 +333,6 @@ Partial Public Class frmFenraVik
         Else
             l_Type = p_Nodes.Attributes("Type").Value
         End If
-        l_Avail = True
         ' A field tied to another through WhenField prints only while that field is active: a
         ' TransparentCheck controller must not start with "X", any other controller must.
         ' Txt_TextChanged applies the matching rule to enable the field on screen.
@@ -638,12 +635,10 @@ Partial Public Class frmFenraVik
 
         Dim fi As New System.IO.FileInfo(p_FileName)
 
-        Dim len As Integer = CInt(fi.Length)
         ' New Byte(8192) has 8193 slots; each read takes at most 8192.
         Dim buff As Byte() = New Byte(8192) {}
         Dim fs As System.IO.FileStream = fi.OpenRead()
         Dim strm As System.IO.Stream = request.GetRequestStream()
-        Dim sent As Integer = 0
         Dim contentLen As Integer = 0
 
         While True
@@ -653,7 +648,6 @@ Partial Public Class frmFenraVik
             contentLen = fs.Read(buff, 0, 8192)
             strm.Write(buff, 0, contentLen)
             If contentLen = 0 Then Exit While
-            sent = (sent + contentLen)
 
         End While
 
@@ -1291,7 +1285,6 @@ Partial Public Class frmFenraVik
     ''' </summary>
     Private Sub AddMenuItems(ByVal p_Nodes As XmlElement)
         Dim l_mnu As ToolStripMenuItem
-        Dim l_page As XmlElement
 
         l_mnu = New ToolStripMenuItem()
         l_mnu.Name = "itmStrana" & p_Nodes.Attributes("Id").Value
@@ -1308,7 +1301,7 @@ Partial Public Class frmFenraVik
         AddHandler Me.mnuFormular.DropDownItems(l_mnu.Name).Click, AddressOf itmStrana_Click
 
         If _MainData.SelectSingleNode("Formular/Pages[@Id='" & p_Nodes.Attributes("Id").Value & "']") Is Nothing Then
-            l_page = Me.AddNode(CType(_MainData.SelectSingleNode("/Formular"), XmlElement), "Pages", New String(0, 1) {{"Id", p_Nodes.Attributes("Id").Value}})
+            Me.AddNode(CType(_MainData.SelectSingleNode("/Formular"), XmlElement), "Pages", New String(0, 1) {{"Id", p_Nodes.Attributes("Id").Value}})
         End If
     End Sub
     ''' <summary>
@@ -1554,7 +1547,6 @@ Partial Public Class frmFenraVik
         Dim l_SubNodes As XmlNode
         Dim l_record As Decimal
         Dim l_Expr As String
-        Dim l_Result As String
         Dim l_Array() As String
 
         ' Vypocet hodnot
@@ -1580,7 +1572,6 @@ Partial Public Class frmFenraVik
                     If l_SubNodes.Attributes("Type").Value = "Calculate" Then
 
                         l_Expr = l_SubNodes.Attributes("Expresion").Value
-                        l_Result = l_Evaluator.EvaluateExpression(l_Expr).ToString("N", CType(Panel1.Controls("TabControl").Controls("Strana" & l_Nodes.Attributes("Id").Value).Controls("txt" & l_SubNodes.Attributes("Id").Value), ctlGet).NumberFormat)
                         Panel1.Controls("TabControl").Controls("Strana" & l_Nodes.Attributes("Id").Value).Controls("txt" & l_SubNodes.Attributes("Id").Value).Text = l_Evaluator.EvaluateExpression(l_Expr).ToString("N", CType(Panel1.Controls("TabControl").Controls("Strana" & l_Nodes.Attributes("Id").Value).Controls("txt" & l_SubNodes.Attributes("Id").Value), ctlGet).NumberFormat)
                         l_Evaluator.AddVariables("txt" & l_SubNodes.Attributes("Id").Value, l_Evaluator.EvaluateExpression(l_Expr))
                     ElseIf l_SubNodes.Attributes("Type").Value = "Copy" AndAlso l_SubNodes.Attributes("Expresion") IsNot Nothing Then
@@ -1607,7 +1598,6 @@ Partial Public Class frmFenraVik
     Public Sub CalculateSizes(ByVal p_Object As Object)
         Dim l_Proportional As Double
         Dim l_Nodes As XmlNode = CType(p_Object.Tag, XmlNode)
-        Dim l_makeImage As Integer
         Dim l_Type As String
         Dim l_Ctrl As ctlGet
 
@@ -1628,10 +1618,6 @@ Partial Public Class frmFenraVik
                     If Val(l_Nodes.Attributes("NumRows").Value) > 1 Then
                         l_Ctrl.Size = New Size(Val(l_Nodes.Attributes("Width").Value) * l_Proportional, Val(l_Nodes.Attributes("Height").Value) * l_Proportional)
                     End If
-                End If
-
-                If CType(p_Object, ctlGet).ControlType = ctlGet.MyControlType.CheckBox Then
-                    l_makeImage = 1
                 End If
 
                 If l_Ctrl.ControlType = ctlGet.MyControlType.TransparentCheck Then
@@ -2129,7 +2115,6 @@ Partial Public Class frmFenraVik
     ''' </summary>
     Private Sub AddToArchive(ByRef p_ZipFile As ICSharpCode.SharpZipLib.Zip.ZipFile, ByVal p_InputFile As String)
         Dim l_File As String
-        Dim l_Exit As Boolean = False
 
         l_File = Path.GetFileName(p_InputFile)
 
