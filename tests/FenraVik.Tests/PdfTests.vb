@@ -7,7 +7,7 @@ Public Class PdfTests
         Return File.ReadAllText(g_Log)
     End Function
 
-    Private Function FillDemo(ByVal p_Ui As Ui) As frmFenraVik
+    Private Function FillDemo() As frmFenraVik
         Samples.Prepare()
         If File.Exists(g_Log) Then File.Delete(g_Log)
         Dim l_Form = OpenForm("Formulář", "DEMO.xml")
@@ -18,7 +18,7 @@ Public Class PdfTests
     <Fact>
     Public Sub SaveWritesTheFilledFormAsPdf()
         Dim l_File As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".pdf")
-        Using l_Ui As New Ui, l_Form = FillDemo(l_Ui)
+        Using l_Ui As New Ui, l_Form = FillDemo()
             l_Ui.ChooseFile(l_Form.SaveFile, l_File)
             l_Form.itmSAVE.PerformClick()
             Dim l_Text As String = Pdf.Text(l_File)
@@ -29,7 +29,7 @@ Public Class PdfTests
 
     <Fact>
     Public Sub PrintOnePageHandsOnlyThatPageToTheReader()
-        Using l_Ui As New Ui, l_Form = FillDemo(l_Ui)
+        Using l_Ui As New Ui, l_Form = FillDemo()
             CType(l_Form.itmTISK.DropDownItems("itmStrana1"), ToolStripMenuItem).PerformClick()
             Dim l_Log As String = ReaderLog()
             Assert.StartsWith("print /p /h ", l_Log)
@@ -40,7 +40,7 @@ Public Class PdfTests
 
     <Fact>
     Public Sub PrintAllPagesHandsEveryPageToTheReader()
-        Using l_Ui As New Ui, l_Form = FillDemo(l_Ui)
+        Using l_Ui As New Ui, l_Form = FillDemo()
             CType(l_Form.itmTISK.DropDownItems("itmStranaAll"), ToolStripMenuItem).PerformClick()
             Dim l_Log As String = ReaderLog()
             Assert.StartsWith("print /p /h ", l_Log)
@@ -51,7 +51,7 @@ Public Class PdfTests
 
     <Fact>
     Public Sub ShowOpensThePdfInTheReader()
-        Using l_Ui As New Ui, l_Form = FillDemo(l_Ui)
+        Using l_Ui As New Ui, l_Form = FillDemo()
             l_Form.itmADOBE.PerformClick()
             Dim l_Log As String = ReaderLog()
             Assert.StartsWith("show /n ", l_Log)
@@ -62,7 +62,7 @@ Public Class PdfTests
     <Fact>
     Public Sub ClosingTheWindowWritesFilePdfFirst()
         Using l_Ui As New Ui
-            Dim l_Form = FillDemo(l_Ui)
+            Dim l_Form = FillDemo()
             Dim l_Data As String = Environment.GetEnvironmentVariable("EkoSoftDir")
             l_Ui.Answer(DialogResult.No)
             l_Form.Close()
@@ -75,7 +75,7 @@ Public Class PdfTests
     <Fact>
     Public Sub FieldsPrintAlignedInTheirBoxes()
         Dim l_File As String = Path.GetTempFileName()
-        Using l_Ui As New Ui, l_Form = FillDemo(l_Ui)
+        Using l_Ui As New Ui, l_Form = FillDemo()
             l_Form.GeneratePDFiText(l_File)
             ' Layout units are tenths of a millimetre: 0.1 / 0.35294 points each.
             Dim l_Left = Pdf.Edges(l_File, "Petr")
@@ -90,7 +90,7 @@ Public Class PdfTests
     <Fact>
     Public Sub FillModePrintsBlackAndEditModeBlueWithBoldFields()
         Dim l_File As String = Path.GetTempFileName()
-        Using l_Ui As New Ui, l_Form = FillDemo(l_Ui)
+        Using l_Ui As New Ui, l_Form = FillDemo()
             l_Form.GeneratePDFiText(l_File, "1")
             Assert.Contains("0 0 0 rg", Pdf.Content(l_File, 1))
             Assert.DoesNotContain("0 0 1 rg", Pdf.Content(l_File, 1))
@@ -105,7 +105,7 @@ Public Class PdfTests
     <Fact>
     Public Sub UncheckedWhenFieldAndListsFollowTheScreen()
         Dim l_File As String = Path.GetTempFileName()
-        Using l_Ui As New Ui, l_Form = FillDemo(l_Ui)
+        Using l_Ui As New Ui, l_Form = FillDemo()
             l_Form.GeneratePDFiText(l_File, "1")
             Dim l_Text As String = Pdf.Text(l_File)
             Assert.Contains("Poznámka u zaškrtnutí", l_Text)
@@ -130,7 +130,7 @@ Public Class PdfTests
     Public Sub BackgroundFollowsTheScreenAndPagesWithoutBlankKeepTheirFullPicture()
         Dim l_File As String = Path.GetTempFileName()
         Dim l_Forms As String = Path.Combine(Samples.FormsDir(), "DEMO")
-        Using l_Ui As New Ui, l_Form = FillDemo(l_Ui)
+        Using l_Ui As New Ui, l_Form = FillDemo()
             Assert.Equal("S podkladem", l_Form.itmPodklad.Text)
             l_Form.GeneratePDFiText(l_File)
             Assert.Equal(File.ReadAllBytes(Path.Combine(l_Forms, "_DEMO1.jpg")), Pdf.Picture(l_File, 1))
