@@ -190,11 +190,12 @@ Public Class MyControlSetup
 
     ''' <summary>
     ''' The setup control hides itself when finished; closing the drop-down here releases
-    ''' DropDownControl in EditValue.
+    ''' DropDownControl in EditValue. The grid puts it into its drop-down window before showing
+    ''' that window, which reads as hidden too, so only a hide while the window is shown counts.
     ''' </summary>
     Private Sub myForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' has the window closed
-        If Not CType(sender, Control).Visible Then
+        If Not CType(sender, Control).Visible AndAlso CType(sender, Control).Parent?.Visible Then
             ' yep
             CloseDropDownWindow()
         End If

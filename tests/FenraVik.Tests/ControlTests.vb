@@ -31,13 +31,14 @@ Public Class ControlTests
         End Sub
         Public Sub DropDownControl(ByVal p_Control As Control) Implements IWindowsFormsEditorService.DropDownControl
             ' Like a PropertyGrid's drop-down, it stays until the editor closes it, and the host
-            ' stays alive after that.
+            ' stays alive after that. A close asked for while the control is put in, before the user
+            ' acts, ends it, and the user's action then does not run.
             Dim l_DropDown As New Form
+            g_Closed = False
             l_DropDown.Controls.Add(p_Control)
             l_DropDown.Show()
             Ui.Pump(100)
-            g_Closed = False
-            g_User(CType(p_Control, ctlGetSetup))
+            If Not g_Closed Then g_User(CType(p_Control, ctlGetSetup))
             Ui.PumpUntil(Function() g_Closed, 5)
             l_DropDown.Hide()
         End Sub
